@@ -1,0 +1,5 @@
+Partial Public Class ConsoleForm
+	Inherits System.Windows.Forms.Form
+
+
+End Class
