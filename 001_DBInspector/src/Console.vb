@@ -25,8 +25,8 @@ Public Class Console
     End Sub
 
     Private Sub BtnLoad_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnLoad.Click
-        DB1 = New MSAccess(TxtFile1.Text, TxtWorkGroup1.Text)
-        DB2 = New MSAccess(TxtFile2.Text, TxtWorkgroup2.Text)
+        DB1 = New MSAccess(TxtFile1.Text, TxtWorkGroup1.Text, "", "")
+        DB2 = New MSAccess(TxtFile2.Text, TxtWorkgroup2.Text, "", "")
         Try
             TxtTrace.Text = ""
             DB1.OpenConnection()
@@ -128,7 +128,7 @@ Public Class Console
         TxtPreview.SelectionColor = Color.DarkGray
         TxtPreview.SelectionFont = New Font("Century Gothic", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         TxtPreview.SelectedText = Sql.Description & ControlChars.CrLf & ControlChars.CrLf
-        Dim str As New SydaRa.StringBuilder(ControlChars.CrLf & ControlChars.CrLf, 100)
+        Dim str As New SydaRa.Text.StringBuilder(ControlChars.CrLf & ControlChars.CrLf, 100)
         For Each item As String In Sql.SQL
             str.Append(item)
         Next

@@ -14,15 +14,6 @@ Partial Public Class ConsoleForm
  Inherits System.Windows.Forms.Form
 
 
-#Region "Properties"
-
-  Private Property DefaultCommandLine() As CommandLine 'The default command line used for all comparisons
-  Private Property CurrentProfile() As Profile
-
-#End Region
-
-
-
 #Region "Preview panel logic"
 
   ''' <summary>
@@ -233,7 +224,7 @@ Partial Public Class ConsoleForm
       Me.BtnRunSql2.Enabled = True
       ' Scripting is enabled only for Access profiles. This line requires CurrentProfile to be
       ' set whenever a list has a selection.
-      Me.BtnScriptSql.Enabled = (CurrentProfile.Type = ConnectionSettings.ProfileTypes.Access)
+      Me.BtnScriptSql.Enabled = (CurrentProfile.Type = ConnectionSettings.ProfileTypes.MSAccess)
 
       ' Preview, edit and command-line actions work on a single SqlCommand, so they are enabled
       ' only for exactly one selected item. Run and Script accept several items.
@@ -268,12 +259,12 @@ Partial Public Class ConsoleForm
 
 
   Private Sub MIViewList_Click(ByVal sender As Object, ByVal e As EventArgs)
-    LstResults.View = View.List
+    LstResults.View = System.Windows.Forms.View.List
   End Sub
 
 
   Private Sub MIViewIcons_Click(ByVal sender As Object, ByVal e As EventArgs)
-    LstResults.View = View.LargeIcon
+    LstResults.View = System.Windows.Forms.View.LargeIcon
   End Sub
 
 #End Region
@@ -295,11 +286,11 @@ Partial Public Class ConsoleForm
       If LoadMostRecent Then
         ' The in-place sort by last access has to run before the sort by name below. The last
         ' item after this sort is the one loaded.
-        [Global].Profiles.Sort(New Profile.ProfileComparer(Profile.ProfileComparer.ProfileComparerTypes.WhenLastAccessed))
+        [Global].Profiles.Sort(New Profile.ProfileComparer(Profile.ProfileComparer.ProfileComparerTypes.bydate))
         LoadProfile(DirectCast([Global].Profiles.Item([Global].Profiles.Count - 1), Profile))
       End If
 
-      [Global].Profiles.Sort(New Profile.ProfileComparer(Profile.ProfileComparer.ProfileComparerTypes.Name))
+      [Global].Profiles.Sort(New Profile.ProfileComparer(Profile.ProfileComparer.ProfileComparerTypes.byname))
       Dim P As Profile
       For Each P In [Global].Profiles
         Dim MI As New MenuItem(P.Name)
@@ -363,14 +354,14 @@ Partial Public Class ConsoleForm
     Me.TxtProfileName.Text = P.Name
 
     Try
-      ' The combo index mapping (0 = none, 1 = Access, 2 = Sql, 3 = PostgreSql) must match the
+      ' The combo index mapping (0 = none, 1 = Access, 2 = Sql Server, 3 = MySql) must match the
       ' one in SaveCurrentProfile.
       Select Case P.Type
-        Case ConnectionSettings.ProfileTypes.Sql
+        Case ConnectionSettings.ProfileTypes.SqlServer
           Me.DrpProfileType.SelectedIndex = 2
-        Case ConnectionSettings.ProfileTypes.Access
+        Case ConnectionSettings.ProfileTypes.MSAccess
           Me.DrpProfileType.SelectedIndex = 1
-        Case ConnectionSettings.ProfileTypes.PostgreSql
+        Case ConnectionSettings.ProfileTypes.MySql
           Me.DrpProfileType.SelectedIndex = 3
         Case Else
           Me.DrpProfileType.SelectedIndex = 0
@@ -525,9 +516,9 @@ Partial Public Class ConsoleForm
           CurrentProfile.Destination = Me.Destination.GetSettings
 
           Select Case Me.DrpProfileType.SelectedIndex
-              Case 1 : CurrentProfile.Type = ConnectionSettings.ProfileTypes.Access
-              Case 2 : CurrentProfile.Type = ConnectionSettings.ProfileTypes.Sql
-              Case 3 : CurrentProfile.Type = ConnectionSettings.ProfileTypes.PostgreSql
+              Case 1 : CurrentProfile.Type = ConnectionSettings.ProfileTypes.MSAccess
+              Case 2 : CurrentProfile.Type = ConnectionSettings.ProfileTypes.SqlServer
+              Case 3 : CurrentProfile.Type = ConnectionSettings.ProfileTypes.MySql
               Case Else
                   Me.DrpProfileType.Focus()
                   SB.Append("Please specify a database type")

@@ -42,10 +42,10 @@ Partial Public Class ConsoleForm
         Dim p As New Profile
         ' Every new profile starts with one ignore rule for stored procedure create and drop
         ' scripts whose names begin with "dt_".
-        Dim r As New Rules.Ignore
+        Dim r As New SydaRa.DB.DBInspector.Rules.Ignore
         r.Name = "Ignore objects beginning with dt_"
-        r.NameMatchType = Rules.NameMatchTypes.BeginsWith
-        r.ObjectTypes = New SqlCommand.SqlCommandTypes() {SqlCommand.SqlCommandTypes.SpCreationScript, SqlCommand.SqlCommandTypes.SpDropCommand}
+        r.NameMatchType = NameMatchTypes.startswith
+        r.ObjectTypes = New SqlCommand.SqlCommandTypes() {SqlCommand.SqlCommandTypes.CreateStoredProcedure, SqlCommand.SqlCommandTypes.UpdateStoredProcedure}
         r.ObjectName = "dt_"
         p.Rules.Add(r)
         p.WhenLastAccessed = DateTime.Now
@@ -187,25 +187,25 @@ Partial Public Class ConsoleForm
         MISelectAll.Enabled = Lst.Items.Count > 0
     End Sub
     Private Sub DrpProfileType_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles DrpProfileType.SelectedIndexChanged
-        ' Index 0 hides both connection panels. Indexes 1 to 3 choose SQL, Access or Xml, and
-        ' source and destination always get the same type.
+        ' Index 0 hides both connection panels. Indexes 1 to 3 choose Access, Sql Server or MySql,
+        ' and source and destination always get the same type.
         Select Case DrpProfileType.SelectedIndex
             Case 0
                 Destination.Visible = False
                 Source.Visible = False
             Case 1
-                Destination.ProfileType = ConnectionSettings.ProfileTypes.SQL
-                Source.ProfileType = ConnectionSettings.ProfileTypes.SQL
+                Destination.ProfileType = ConnectionSettings.ProfileTypes.MSAccess
+                Source.ProfileType = ConnectionSettings.ProfileTypes.MSAccess
                 Destination.Visible = True
                 Source.Visible = True
             Case 2
-                Destination.ProfileType = ConnectionSettings.ProfileTypes.Access
-                Source.ProfileType = ConnectionSettings.ProfileTypes.Access
+                Destination.ProfileType = ConnectionSettings.ProfileTypes.SqlServer
+                Source.ProfileType = ConnectionSettings.ProfileTypes.SqlServer
                 Destination.Visible = True
                 Source.Visible = True
             Case 3
-                Destination.ProfileType = ConnectionSettings.ProfileTypes.Xml
-                Source.ProfileType = ConnectionSettings.ProfileTypes.Xml
+                Destination.ProfileType = ConnectionSettings.ProfileTypes.MySql
+                Source.ProfileType = ConnectionSettings.ProfileTypes.MySql
                 Destination.Visible = True
                 Source.Visible = True
         End Select
@@ -242,21 +242,21 @@ Partial Public Class ConsoleForm
             ElseIf sender Is MIShowIgnored Then
                 ShowIgnored = True
             ElseIf sender Is MIShowSps Then
-                Types = New SqlCommandTypes() {SqlCommandTypes.SpCreationScript, SqlCommandTypes.SpDropCommand}
+                Types = New SqlCommandTypes() {SqlCommandTypes.CreateStoredProcedure, SqlCommandTypes.UpdateStoredProcedure}
             ElseIf sender Is MIShowFunctions Then
-                Types = New SqlCommandTypes() {SqlCommandTypes.UDFCreationScript, SqlCommandTypes.UDFDropCommand}
+                Types = New SqlCommandTypes() {SqlCommandTypes.CreateFunction, SqlCommandTypes.UpdateFunction}
             ElseIf sender Is MIShowIndexes Then
-                Types = New SqlCommandTypes() {SqlCommandTypes.IndexDropCommand, SqlCommandTypes.IndexCreateCommand}
+                Types = New SqlCommandTypes() {SqlCommandTypes.CreateIndex, SqlCommandTypes.UpdateIndex}
             ElseIf sender Is MIShowPrimaryKeys Then
-                Types = New SqlCommandTypes() {SqlCommandTypes.PrimaryKeyCreateCommand, SqlCommandTypes.PrimaryKeyDropCommand}
+                Types = New SqlCommandTypes() {SqlCommandTypes.CreatePrimaryKey, SqlCommandTypes.UpdatePrimaryKey}
             ElseIf sender Is MIShowTables Then
-                Types = New SqlCommandTypes() {SqlCommandTypes.TableCreationScript, SqlCommandTypes.TableCreationValueScript, SqlCommandTypes.TableDropCommand, SqlCommandTypes.TableDataInsert}
+                Types = New SqlCommandTypes() {SqlCommandTypes.CreateTable, SqlCommandTypes.UpdateTable, SqlCommandTypes.CreateColumn, SqlCommandTypes.UpdateColumn}
             ElseIf sender Is MIShowTriggers Then
-                Types = New SqlCommandTypes() {SqlCommandTypes.TriggerCreationScript, SqlCommandTypes.TriggerDropCommand}
+                Types = New SqlCommandTypes() {SqlCommandTypes.CreateTrigger, SqlCommandTypes.UpdateTrigger}
             ElseIf sender Is MIShowViews Then
-                Types = New SqlCommandTypes() {SqlCommandTypes.ViewCreationScript, SqlCommandTypes.ViewDropCommand}
+                Types = New SqlCommandTypes() {SqlCommandTypes.CreateView, SqlCommandTypes.UpdateView}
             ElseIf sender Is MIShowMirroredData Then
-                Types = New SqlCommandTypes() {SqlCommandTypes.DataBatchInsert}
+                Types = New SqlCommandTypes() {SqlCommandTypes.MirrorData}
             End If
 
             ' Each list is refreshed only when its inspector exists, so filtering before a
@@ -305,7 +305,7 @@ Partial Public Class ConsoleForm
                 End If
             Next
         Catch ex As Exception
-            Trace.WriteLine("The results could not be bound: " & ex.Message, "error")
+            System.Diagnostics.Trace.WriteLine("The results could not be bound: " & ex.Message, "error")
         Finally
             Lst.EndUpdate()
         End Try
@@ -335,7 +335,7 @@ Partial Public Class ConsoleForm
                         ' The new rule starts as an exact match on this object's name and type
                         ' only, for example "name - dbo_Orders".
                         NewRule.Name = RuleName & " - " & Sql.ObjectName
-                        NewRule.NameMatchType = Rules.NameMatchTypes.ExactMatch
+                        NewRule.NameMatchType = NameMatchTypes.matches
                         NewRule.ObjectName = Sql.ObjectName
                         NewRule.ObjectTypes = New SqlCommand.SqlCommandTypes() {Sql.Type}
 

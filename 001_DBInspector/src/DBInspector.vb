@@ -24,9 +24,9 @@ Public Class CommandLine
 
 End Class
 
-Public Module Settings
+Public NotInheritable Class Settings
     Public Enum Keys
         WhenLastUpdateChecked = 0
         SqlScriptFileName = 1
     End Enum
-End Module
+End Class

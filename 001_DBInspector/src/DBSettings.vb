@@ -21,7 +21,7 @@ Partial Public Class DBSettings
 
 #Region " Properties "
 
-    Private _ProfileType As SydaRa.DB.DBInspector.ConnectionSettings.ProfileTypes = SydaRa.DB.DBInspector.ConnectionSettings.ProfileTypes.None
+    Private _ProfileType As SydaRa.DB.DBInspector.ConnectionSettings.ProfileTypes = SydaRa.DB.DBInspector.ConnectionSettings.ProfileTypes.none
 
     Public Property ProfileType() As SydaRa.DB.DBInspector.ConnectionSettings.ProfileTypes
         Get
@@ -30,7 +30,7 @@ Partial Public Class DBSettings
         Set(ByVal Value As SydaRa.DB.DBInspector.ConnectionSettings.ProfileTypes)
             _ProfileType = Value
             ' All three panels sit at the same spot, so only the matching panel is shown;
-            ' ProfileTypes.None hides them all.
+            ' ProfileTypes.none hides them all.
             Me.PnlSqlServer.Visible = (Value = SydaRa.DB.DBInspector.ConnectionSettings.ProfileTypes.SqlServer)
             Me.PnlMSAccess.Visible = (Value = SydaRa.DB.DBInspector.ConnectionSettings.ProfileTypes.MSAccess)
             Me.PnlMySql.Visible = (Value = SydaRa.DB.DBInspector.ConnectionSettings.ProfileTypes.MySql)

@@ -132,7 +132,7 @@ Public Class MySql
        Public Overrides Function db_GetTables() As System.Data.DataTable
            Dim SQL As String
 
-           SQL = "select '' as ownername, Name as tablename from MSysObjects where type=1 and Mid([name],1,4)<>""MSys"""
+           SQL = "select '' as ownername, table_name as tablename from information_schema.tables where table_schema = database() and table_type = 'BASE TABLE' order by table_name"
            Return GetDT(SQL)
        End Function
 

@@ -29,6 +29,13 @@ Namespace DBEntities
         Public PrimaryKey As Boolean
         Public MaxLength As Long
         Public AutoIncrement As Boolean
+        Sub New(ByVal Name As String, ByVal ColumnType As Type, ByVal PrimaryKey As Boolean, ByVal MaxLength As Long, ByVal AutoIncrement As Boolean)
+            Me.Name = Name
+            Me.ColumnType = ColumnType
+            Me.PrimaryKey = PrimaryKey
+            Me.MaxLength = MaxLength
+            Me.AutoIncrement = AutoIncrement
+        End Sub
     End Class
 
     Public Class Index
@@ -60,6 +67,10 @@ Namespace DBEntities
         Private _Name As String
         Public Columns As ArrayList
         Public DBProvider As DBProviders
+        Sub New(ByVal Name As String)
+            Me.Name = Name
+            Columns = New ArrayList
+        End Sub
     End Class
 
     Public Class SqlCommand
@@ -161,12 +172,12 @@ Public Class Inspector
             End If
 
             'CHECK PRIMARY KEY
-            Dim PrimarySignature As New SydaRa.StringBuilder(",", 100)
+            Dim PrimarySignature As New SydaRa.Text.StringBuilder(",", 100)
             For Each Col As DBEntities.Column In Tab.Columns
                 If Col.PrimaryKey Then PrimarySignature.Append(Col.Name(True))
             Next
 
-            Dim PrimarySignature2 As New SydaRa.StringBuilder(",", 100)
+            Dim PrimarySignature2 As New SydaRa.Text.StringBuilder(",", 100)
             If Not Tab2 Is Nothing Then
                 For Each Col As DBEntities.Column In Tab2.Columns
                     If Col.PrimaryKey Then PrimarySignature2.Append(Col.Name(True))
@@ -199,19 +210,19 @@ Public Class Inspector
     End Sub
 
     Public Function GenerateCreateColumnSQL(ByVal T As DBEntities.Table, ByVal C As DBEntities.Column) As String
-        Dim SQL As New SydaRa.StringBuilder(vbCrLf, 100)
+        Dim SQL As New SydaRa.Text.StringBuilder(vbCrLf, 100)
         Return "ALTER TABLE " & T.Name(True) & " ADD COLUMN " & GetDBColumnDescription(C) & ";"
     End Function
 
     Public Function GenerateAppendColumnSQL(ByVal T As DBEntities.Table, ByVal C As DBEntities.Column) As String
-        Dim SQL As New SydaRa.StringBuilder(vbCrLf, 100)
+        Dim SQL As New SydaRa.Text.StringBuilder(vbCrLf, 100)
         Return "ALTER TABLE " & T.Name(True) & " ALTER COLUMN " & GetDBColumnDescription(C) & ";"
     End Function
 
 
     Public Function GenerateCreateTableSQL(ByVal T As DBEntities.Table) As String
-        Dim SQL As New SydaRa.StringBuilder(vbCrLf, 100)
-        Dim Cols As New SydaRa.StringBuilder("," & vbCrLf, 100)
+        Dim SQL As New SydaRa.Text.StringBuilder(vbCrLf, 100)
+        Dim Cols As New SydaRa.Text.StringBuilder("," & vbCrLf, 100)
         SQL.Append("CREATE TABLE " & T.Name(True) & "(")
         For Each C As DBEntities.Column In T.Columns
             Cols.Append(GetDBColumnDescription(C))

@@ -354,6 +354,16 @@ Public Class Engine
                     Inspector2Structure = New MSSqlInspector(New MSSqlServer())
                 End If
 
+            Case ConnectionSettings.ProfileTypes.MySql
+                If ResetSource = True Then
+                    Inspector1 = New MySqlInspector(New MySql(CurrentProfile.Source.MySqlServer, CurrentProfile.Source.MySqlDatabase, CurrentProfile.Source.MySqlPort, CurrentProfile.Source.MySqlUsername, CurrentProfile.Source.MySqlPassword))
+                    Inspector1Structure = New MySqlInspector(New MySql())
+                End If
+                If ResetDestination = True Then
+                    Inspector2 = New MySqlInspector(New MySql(CurrentProfile.Destination.MySqlServer, CurrentProfile.Destination.MySqlDatabase, CurrentProfile.Destination.MySqlPort, CurrentProfile.Destination.MySqlUsername, CurrentProfile.Destination.MySqlPassword))
+                    Inspector2Structure = New MySqlInspector(New MySql())
+                End If
+
         End Select
         Return True
     End Function

@@ -46,7 +46,7 @@ Namespace DBInspector
 				Dim text As String = ""
 				ColumnDescription = GetDBColumnDescription(C)
 
-				SqlCmd.SQL.Add("ALTER TABLE " & T(True, False) & _
+				SqlCmd.SQL.Add("ALTER TABLE " & T.FullName(True, False) & _
 				 " ADD COLUMN " & ColumnDescription & ";")
 			Catch Ex As Exception
 				SqlCmd.UserComment.Append(Ex.Message)
@@ -59,7 +59,7 @@ Namespace DBInspector
 			Try
 				ColumnDescription = GetDBColumnDescription(SourceCol)
 
-				SqlCmd.SQL.Add("ALTER TABLE " & T(True, False) & _
+				SqlCmd.SQL.Add("ALTER TABLE " & T.FullName(True, False) & _
 					" ALTER COLUMN " & ColumnDescription & ";")
 			Catch Ex As Exception
 				SqlCmd.UserComment.Append(Ex.Message)
@@ -159,9 +159,9 @@ Namespace DBInspector
 
 
 		Protected Overrides Sub LoadColumns(ByVal DB As BaseDatabase, ByRef Table As Table)
-			System.Diagnostics.Trace.WriteLine("Checking " & Table(False, False) & "...", "info")
+			System.Diagnostics.Trace.WriteLine("Checking " & Table.FullName(False, False) & "...", "info")
 
-			Table.Columns.AddRange(DB.db_GetColumns(Table(False, False), Table.Owner, ""))
+			Table.Columns.AddRange(DB.db_GetColumns(Table.FullName(False, False), Table.Owner, ""))
 		End Sub
 
 		Protected Overrides Sub CompareViews(ByVal DatabaseToCopyInto As BaseInspector)

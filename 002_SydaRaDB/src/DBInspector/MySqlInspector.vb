@@ -23,6 +23,10 @@ Namespace DBInspector
         End Property
 
 
+        Public Sub New(ByVal DB As MySql)
+            MyBase.New(DB)
+        End Sub
+
 #Region " Object comparers "
 
         Protected Overrides Sub CompareTriggers(ByVal DatabaseToCopyInto As BaseInspector)

@@ -52,6 +52,11 @@ Public Class Table
 		End Set
 	End Property
 	Private _Name As String
+	Public ReadOnly Property FullName(Optional ByVal IncludeSquareBrackets As Boolean = False, Optional ByVal PrefixOwner As Boolean = False) As String
+		Get
+			Return Name(IncludeSquareBrackets, PrefixOwner)
+		End Get
+	End Property
 
 
 	Public Sub New()
