@@ -427,7 +427,7 @@ Partial Public Class ConsoleForm
   End Function
 
 
-  Private Sub OnViewMappings_ReloadTables() Handles ViewMappingsControl1.ReloadTables
+  Private Sub OnViewMappings_ReloadTables() Handles ViewMappingsControl1.ReloadTables, BtnLoadMappings.LinkClicked
     If Not LoadMappings() Then
       MsgBox("Please specify a valid source connection first", MsgBoxStyle.OKOnly, "Mappings")
     End If

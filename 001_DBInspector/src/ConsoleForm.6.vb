@@ -78,9 +78,6 @@ Partial Public Class ConsoleForm
                 MsgBox("Your file could not be deleted: " & ex.Message & ". Try editing " & PathToProfiles.FullName & " directly")
             End Try
         Next
-        ' The remaining profiles are saved before the list is reloaded, so the deleted profile
-        ' does not come back from disk.
-        BtnSaveSettings_Click(Nothing, Nothing)
         LoadExistingProfiles(True)
     End Sub
     Private Sub TxtProfileName_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TxtProfileName.TextChanged

@@ -17,7 +17,7 @@ Namespace DBInspector
         ''' <summary>
         ''' The pattern of characters under which ALTER is matched
         ''' </summary>
-        Private ReplaceCreateOrAlertPrefixPattern As String = "^(create)|(alter)"
+        Private ReplaceCreateOrAlertPrefixPattern As String = "^(create|alter)"
 
         ''' <summary>
         ''' Member names are turned into SQL keywords with ToString inside regex patterns and

@@ -1,0 +1,225 @@
+''' <summary>
+''' The branches the compare rests on: column matching, index and key SQL, the text-based compare,
+''' Sql Server column SQL, the command line profile and the mirrored data of mapped tables. Sql
+''' Server can't run here, so the inspectors are filled in memory.
+''' </summary>
+Public Class InspectorTests
+
+    Private Shared Function Col(ByVal Name As String, ByVal Type As ColumnTypes, ByVal Size As Long, Optional ByVal Nullable As Boolean = False, Optional ByVal Key As Boolean = False, Optional ByVal Provider As DBProviders = DBProviders.MSSQLServer) As Column
+        Return New Column(Provider, Name, Type, Key, Size, False, Nullable, False, "", "")
+    End Function
+
+    Private Shared Function Tbl(ByVal Name As String, ByVal ParamArray Columns() As Column) As Table
+        Dim T As New Table(Name)
+        T.Owner = "dbo"
+        T.Columns.AddRange(Columns)
+        Return T
+    End Function
+
+    Private Shared Function Find(ByVal Inspector As BaseInspector, ByVal Description As String) As SqlCommand
+        For Each Cmd As SqlCommand In Inspector.PendingSql
+            If Cmd.Description = Description Then Return Cmd
+        Next
+        Return Nothing
+    End Function
+
+    <Fact>
+    Public Sub ColumnMatchesComparesWhatBothProvidersShare()
+        Dim Note As Column = Col("Note", ColumnTypes.varchar, 50)
+        Dim Price As Column = Col("Price", ColumnTypes.decimal, 9)
+        Price.Precision = 10
+        Price.Scale = 2
+        Dim T As Table = Tbl("Orders", Note, Price)
+
+        Assert.Same(Note, T.ColumnMatches(Col("NOTE", ColumnTypes.varchar, 50)))
+        Assert.Null(T.ColumnMatches(Col("Note", ColumnTypes.varchar, 50, Nullable:=True)))
+        Assert.Same(Note, T.ColumnMatches(Col("Note", ColumnTypes.varchar, 50, Nullable:=True, Provider:=DBProviders.MSAccess)))
+        Assert.Null(T.ColumnMatches(Col("Note", ColumnTypes.varchar, 100)))
+        Assert.Same(Note, T.ColumnMatches(Col("Note", ColumnTypes.varchar, -1)))
+        Assert.Same(Note, T.ColumnMatches(Col("Note", ColumnTypes.varchar, 100, Provider:=DBProviders.MySql)))
+
+        Dim Sought As Column = Col("Price", ColumnTypes.decimal, 9)
+        Sought.Precision = 10
+        Sought.Scale = 2
+        Assert.Same(Price, T.ColumnMatches(Sought))
+        Sought.Scale = 3
+        Assert.Null(T.ColumnMatches(Sought))
+        Sought.Scale = 2
+        Sought.Precision = 12
+        Assert.Null(T.ColumnMatches(Sought))
+    End Sub
+
+    <Fact>
+    Public Sub IndexSqlCarriesItsOptions()
+        Dim Unique As New Index("Orders", "IX_Code", False, True, True, True, New ArrayList({"Code", "[Region]"}))
+        Dim WasNonClustered As New Index("Orders", "IX_Code", False, True, False, False, New ArrayList({"Code"}))
+        Dim WasClustered As New Index("Orders", "IX_Code", True, False, False, False, New ArrayList({"Code"}))
+
+        Assert.Equal("CREATE UNIQUE NONCLUSTERED INDEX [IX_Code] ON [Orders] ([Code], [Region]) WITH IGNORE_DUP_KEY", Unique.GenerateCreateIndexSql(Nothing))
+        Assert.Equal("CREATE UNIQUE NONCLUSTERED INDEX [IX_Code] ON [Orders] ([Code], [Region]) WITH DROP_EXISTING, IGNORE_DUP_KEY", Unique.GenerateCreateIndexSql(WasNonClustered))
+        Assert.Equal("CREATE UNIQUE NONCLUSTERED INDEX [IX_Code] ON [Orders] ([Code], [Region]) WITH IGNORE_DUP_KEY", Unique.GenerateCreateIndexSql(WasClustered))
+        Assert.Equal("CREATE CLUSTERED INDEX [IX_Code] ON [Orders] ([Code])", WasClustered.GenerateCreateIndexSql(Nothing))
+        Assert.Equal("CREATE CLUSTERED INDEX [IX_Code] ON [Orders] ([Code]) WITH DROP_EXISTING", WasClustered.GenerateCreateIndexSql(WasNonClustered))
+    End Sub
+
+    <Fact>
+    Public Sub CompareReplacesChangedKeysAndIndexes()
+        Dim E As Engine = EngineTests.SqlServerEngine(New MSSqlServer(), New MSSqlServer())
+        With E.Inspector1
+            .Tables.Add(Tbl("Orders", Col("Id", ColumnTypes.int, 4, Key:=True), Col("Code", ColumnTypes.varchar, 10, Key:=True)))
+            .Tables.Add(Tbl("Customers", Col("Id", ColumnTypes.int, 4, Key:=True)))
+            .Tables.Add(Tbl("Order Items", Col("Id", ColumnTypes.int, 4, Key:=True)))
+            .PrimaryKeys.Add(New Index("Orders", "PK_Orders", True))
+            .PrimaryKeys.Add(New Index("Customers", "PK_Customers", True))
+            .Indexes.Add(New Index("Orders", "IX_Code", False, True, False, False, New ArrayList({"Code"})))
+            .Indexes.Add(New Index("Customers", "IX_Id", False, True, False, False, New ArrayList({"Id"})))
+        End With
+        With E.Inspector2
+            .Tables.Add(Tbl("Orders", Col("Id", ColumnTypes.int, 4, Key:=True), Col("Code", ColumnTypes.varchar, 10)))
+            .Tables.Add(Tbl("Customers", Col("Id", ColumnTypes.int, 4, Key:=True)))
+            .PrimaryKeys.Add(New Index("Orders", "PK_Orders", True))
+            .PrimaryKeys.Add(New Index("Customers", "PK_Customers", True))
+            .Indexes.Add(New Index("Orders", "IX_Code", True, False, False, False, New ArrayList({"Code"})))
+            .Indexes.Add(New Index("Customers", "IX_Id", False, True, False, False, New ArrayList({"Id"})))
+        End With
+
+        E.Compare(True)
+
+        Dim Key As SqlCommand = Find(E.Inspector2, "Update Orders primary key")
+        Assert.Equal(SqlCommand.SqlCommandTypes.UpdatePrimaryKey, Key.Type)
+        Assert.Equal(New Object() {"ALTER TABLE [dbo].[Orders] DROP CONSTRAINT PK_Orders;", "ALTER TABLE [dbo].[Orders] ADD CONSTRAINT PK_Orders PRIMARY KEY([id],[code]);"}, Key.SQL.ToArray())
+        Assert.Equal("The current key is PK_Orders", Key.DescriptionOfCurrentObject.ToString())
+        Dim NewKey As SqlCommand = Find(E.Inspector2, "Create Order Items primary key")
+        Assert.Equal(SqlCommand.SqlCommandTypes.CreatePrimaryKey, NewKey.Type)
+        Assert.Equal("PK_Order_Items", NewKey.ObjectName)
+        Assert.Equal(New Object() {"ALTER TABLE [dbo].[Order Items] ADD CONSTRAINT PK_Order_Items PRIMARY KEY([id]);"}, NewKey.SQL.ToArray())
+
+        Dim Rebuilt As SqlCommand = Find(E.Inspector2, "Update index Orders.IX_Code")
+        Assert.Equal(New Object() {"DROP INDEX [Orders].[IX_Code]", "CREATE NONCLUSTERED INDEX [IX_Code] ON [Orders] ([Code])"}, Rebuilt.SQL.ToArray())
+        Assert.Equal("CREATE CLUSTERED INDEX [IX_Code] ON [Orders] ([Code])", Rebuilt.DescriptionOfCurrentObject.ToString())
+        ' Customers is the same on both sides; the new table is created, so 4 commands in all.
+        Assert.Equal(4, E.Inspector2.PendingSql.Count)
+        Assert.NotNull(Find(E.Inspector2, "Create table Order Items"))
+    End Sub
+
+    <Fact>
+    Public Sub TextCompareTreatsCreateAndAlterAlike()
+        Dim E As Engine = EngineTests.SqlServerEngine(New MSSqlServer(), New MSSqlServer())
+        E.Inspector1.StoredProcedures.Add(New StoredProcedure("pSame", "create procedure pSame as select 1", 33))
+        E.Inspector2.StoredProcedures.Add(New StoredProcedure("pSame", "  ALTER PROCEDURE pSame as select 1" & vbCrLf, 35))
+        E.Inspector1.Views.Add(New View("vSame", "create view vSame as select 1 as a", 34))
+        E.Inspector2.Views.Add(New View("vSame", "ALTER VIEW vSame as select 1 as a", 33))
+        E.Inspector1.Triggers.Add(New Trigger("tAudit", "create trigger tAudit on Orders for insert as select 1", 52))
+        E.Inspector2.Triggers.Add(New Trigger("tAudit", "create trigger tAudit on Orders for update as select 1", 52))
+        E.Inspector1.Functions.Add(New UserDefinedFunction("fNew", "CREATE FUNCTION fNew() RETURNS INT AS BEGIN RETURN 1 END", 55))
+
+        E.Compare(True)
+
+        Assert.Equal(2, E.Inspector2.PendingSql.Count)
+        Dim Trig As SqlCommand = Find(E.Inspector2, "Update trigger tAudit")
+        Assert.Equal(SqlCommand.SqlCommandTypes.UpdateTrigger, Trig.Type)
+        Assert.Equal("ALTER TRIGGER tAudit on Orders for insert as select 1", Trig.SQL(0))
+        Assert.Equal("create trigger tAudit on Orders for update as select 1", Trig.DescriptionOfCurrentObject.ToString())
+        Dim Func As SqlCommand = Find(E.Inspector2, "Create function fNew")
+        Assert.Equal(SqlCommand.SqlCommandTypes.CreateFunction, Func.Type)
+        Assert.Equal(New Object() {"CREATE FUNCTION fNew() RETURNS INT AS BEGIN RETURN 1 END"}, Func.SQL.ToArray())
+        Assert.Equal("", Func.DescriptionOfCurrentObject.ToString())
+    End Sub
+
+    <Fact>
+    Public Sub SqlServerDescribesColumnsAndReplacesDefaults()
+        Dim I As New MSSqlInspector(New MSSqlServer())
+        Assert.Equal("Email VARCHAR(100) NULL ", I.GetDBColumnDescription(Col("Email", ColumnTypes.varchar, 100, Nullable:=True)))
+        Dim Price As Column = Col("Price", ColumnTypes.decimal, 9)
+        Assert.Equal("Price DECIMAL NOT NULL ", I.GetDBColumnDescription(Price))
+        Price.Precision = 10
+        Price.Scale = 2
+        Assert.Equal("Price DECIMAL(10,2) NOT NULL ", I.GetDBColumnDescription(Price))
+        Dim Id As New Column(DBProviders.MSSQLServer, "Id", ColumnTypes.int, True, 4, True, True, False, "", "")
+        Assert.Equal("Id INT IDENTITY NOT NULL ", I.GetDBColumnDescription(Id))
+
+        Dim Orders As Table = Tbl("Orders")
+        Dim Source As New Column(DBProviders.MSSQLServer, "Qty", ColumnTypes.smallint, False, 2, False, False, True, "(1)", "")
+        Dim Destination As New Column(DBProviders.MSSQLServer, "Qty", ColumnTypes.int, False, 4, False, False, True, "(0)", "DF_Orders_Qty")
+        Dim Alter As New SqlCommand(SqlCommand.SqlCommandTypes.UpdateColumn, "Qty", "Update column Orders.Qty")
+        I.GenerateAlterColumnSQL(Alter, Orders, Source, Destination)
+        Assert.Equal(New Object() {
+            "ALTER TABLE [dbo].[Orders] DROP CONSTRAINT [Qty]",
+            "ALTER TABLE [dbo].[Orders] ALTER COLUMN Qty SMALLINT NOT NULL ;",
+            "ALTER TABLE [dbo].[Orders] ADD CONSTRAINT [Qty] DEFAULT (1) FOR [Qty]"}, Alter.SQL.ToArray())
+        Dim NoDefaults As New SqlCommand(SqlCommand.SqlCommandTypes.UpdateColumn, "Qty", "Update column Orders.Qty")
+        I.GenerateAlterColumnSQL(NoDefaults, Orders, Col("Qty", ColumnTypes.smallint, 2), Col("Qty", ColumnTypes.int, 4))
+        Assert.Equal(New Object() {"ALTER TABLE [dbo].[Orders] ALTER COLUMN Qty SMALLINT NOT NULL ;"}, NoDefaults.SQL.ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub ProfileReadsTheCommandLine()
+        Dim P As Profile = Profile.LoadFromCommandLine({"-SourceServer", """db one""", "-sourcedatabase", "Sales", "-destinationserver", "db2", "-destinationdatabase", "Sales"}, True, True)
+        Assert.Equal(ConnectionSettings.ProfileTypes.SqlServer, P.Type)
+        Assert.Equal("db one", P.Source.MsSqlServer)
+        Assert.Equal("db2", P.Destination.MsSqlServer)
+        Dim A As Profile = Profile.LoadFromCommandLine({"-type", "msACCESS", "-sourcefile", """C:\data\a.mdb"""}, True, False)
+        Assert.Equal(ConnectionSettings.ProfileTypes.MSAccess, A.Type)
+        Assert.Equal("C:\data\a.mdb", A.Source.MsAccessFile)
+
+        Dim Failure = Function(ByVal Args As String(), ByVal SourceRequired As Boolean, ByVal DestinationRequired As Boolean) Assert.Throws(Of Exception)(Sub() Profile.LoadFromCommandLine(Args, SourceRequired, DestinationRequired)).Message
+        Assert.Equal("An unrecognized type was provided. Please use one of: MSAccess, SqlServer, MySql", Failure({"-type", "oracle"}, False, False))
+        Assert.Equal("Sorry, the 'MySql' connection type is not supported", Failure({"-type", "mysql"}, False, False))
+        Assert.Equal("Sql Server command lines must include the following flags: -sourceserver -sourcedatabase", Failure({"-sourceserver", "db1"}, True, False))
+        Assert.Equal("Sql Server command lines must include the following flags: -destinationserver -destinationdatabase", Failure({"-destinationserver", "db1"}, False, True))
+        Assert.Equal("MS Access command lines must include the following flags: -sourcefile", Failure({"-type", "MSAccess"}, True, False))
+        Assert.Equal("MS Access command lines must include the following flags: -destinationfile", Failure({"-type", "MSAccess", "-sourcefile", "a.mdb"}, True, True))
+    End Sub
+
+    ''' <summary>A Sql Server whose dbo.Countries table is held in memory.</summary>
+    Private Class CountriesServer
+        Inherits MSSqlServer
+        Private ReadOnly Countries As New DataTable
+
+        Public Sub New(ByVal ParamArray Rows() As String)
+            Countries.Columns.Add("Code", GetType(String))
+            Countries.Columns.Add("Name", GetType(String))
+            Countries.Columns.Add("Population", GetType(Integer))
+            For Each Row As String In Rows
+                Countries.Rows.Add(Row.Split("|"c))
+            Next
+        End Sub
+
+        Public Overrides Function GetDT(ByVal SQL As String, Optional ByVal FillSchema As Boolean = False) As DataTable
+            If SQL <> "select * from [dbo].[Countries]" Then Throw New ArgumentException(SQL)
+            Return Countries.Copy()
+        End Function
+
+        Public Overrides Function db_GetColumns(ByVal TableName As String, Optional ByVal OwnerName As String = "", Optional ByVal Columns As String = "") As ArrayList
+            Return New ArrayList({New Column("code", ColumnTypes.char, True), New Column("NAME", ColumnTypes.nvarchar, False), New Column("population", ColumnTypes.int, False)})
+        End Function
+    End Class
+
+    Private Shared Function MirrorCountries(ByVal Source As CountriesServer, ByVal Destination As CountriesServer) As BaseInspector
+        Dim E As Engine = EngineTests.SqlServerEngine(Source, Destination)
+        Dim Countries As New Profile.MappedTable
+        Countries.Name = "Countries"
+        Countries.Owner = "dbo"
+        E.CurrentProfile.MappingTables.Add(Countries)
+        E.Compare(True)
+        Return E.Inspector2
+    End Function
+
+    <Fact>
+    Public Sub CompareMirrorsMappedTablesMissingRows()
+        Dim NZ As String = "NZ|New Zealand|5100000"
+        Dim CI As String = "CI|Côte d'Ivoire|26000000"
+
+        Dim Destination As BaseInspector = MirrorCountries(New CountriesServer(NZ, CI), New CountriesServer(NZ))
+        Assert.Equal(1, Destination.PendingSql.Count)
+        Dim Mirror As SqlCommand = Find(Destination, "Mirror data in Countries table")
+        Assert.Equal(SqlCommand.SqlCommandTypes.MirrorData, Mirror.Type)
+        Assert.Equal(New Object() {
+            "delete from [dbo].[Countries]",
+            "insert into [dbo].[Countries]([code], [name], [population]) values ('NZ', 'New Zealand', 5100000)",
+            "insert into [dbo].[Countries]([code], [name], [population]) values ('CI', 'Côte d''Ivoire', 26000000)"}, Mirror.SQL.ToArray())
+
+        Assert.Empty(MirrorCountries(New CountriesServer(NZ), New CountriesServer(CI, NZ)).PendingSql)
+    End Sub
+
+End Class
