@@ -246,9 +246,9 @@ Public Module [Global]
         End Try
 
 
-        ' Help is recognised only when it is the sole argument. It is checked before the licence,
-        ' so free users can still see the flags.
-        If Cmd.Length = 2 Then
+        ' Help is recognised when it is the first argument, so -logto may follow it. It is checked
+        ' before the licence, so free users can still see the flags.
+        If Cmd.Length >= 2 Then
             Dim strArg As String = Cmd(1).ToLower
             ' Only one leading dash is removed, so "help", "-help", "?" and "-?" all match.
             If strArg.StartsWith("-") Then strArg = strArg.Substring(1)

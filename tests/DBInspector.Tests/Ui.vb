@@ -78,12 +78,16 @@ Public Module Ui
     ''' </summary>
     Public Function Dialogs(ByVal Act As Action, Optional ByVal Answer As Func(Of Form, Boolean) = Nothing) As List(Of String)
         Dim Captions As New List(Of String)
+        Dim Seen As New List(Of Form)
         Dim Answered As New List(Of Form)
         Dim Tmr As New Timer With {.Interval = 50}
         AddHandler Tmr.Tick, Sub()
                                  For Each F As Form In Application.OpenForms.Cast(Of Form)().ToList()
                                      If F.Modal AndAlso F.Visible AndAlso Not Answered.Contains(F) Then
-                                         If Not Captions.Contains(F.Text) OrElse Answered.Count < Captions.Count Then Captions.Add(F.Text)
+                                         If Not Seen.Contains(F) Then
+                                             Seen.Add(F)
+                                             Captions.Add(F.Text)
+                                         End If
                                          If If(Answer Is Nothing, ClickButton(F, "OK") OrElse ClickButton(F, "Yes"), Answer(F)) Then Answered.Add(F)
                                      End If
                                  Next
@@ -98,11 +102,14 @@ Public Module Ui
         Return Captions
     End Function
 
-    ''' <summary>Clicks the enabled button whose caption is Caption (ignoring the access-key ampersand).</summary>
+    ''' <summary>
+    ''' Clicks the enabled button whose caption is Caption (ignoring the access-key ampersand), once
+    ''' the answering timer's tick is over, so that a dialog the click opens is answered too.
+    ''' </summary>
     Public Function ClickButton(ByVal Parent As Control, ByVal Caption As String) As Boolean
         For Each C As Control In Parent.Controls
             If TypeOf C Is Button AndAlso C.Enabled AndAlso C.Text.Replace("&", "") = Caption Then
-                DirectCast(C, Button).PerformClick()
+                C.BeginInvoke(New Action(AddressOf DirectCast(C, Button).PerformClick))
                 Return True
             End If
             If ClickButton(C, Caption) Then Return True
