@@ -138,20 +138,7 @@ Public Class EditCommandLineForm
 
     Private Sub BtnBrowse_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtnBrowse.Click
         Using Dlg As New System.Windows.Forms.OpenFileDialog
-            Dlg.Title = "Select the program to run"
-            Dlg.Filter = "Programs (*.exe)|*.exe|All files (*.*)|*.*"
-            Dlg.CheckFileExists = True
-            Try
-                If TxtFilePath.Text.Trim <> "" Then
-                    Dlg.InitialDirectory = System.IO.Path.GetDirectoryName(TxtFilePath.Text.Trim)
-                    Dlg.FileName = System.IO.Path.GetFileName(TxtFilePath.Text.Trim)
-                End If
-            Catch ex As Exception
-                ' An unusable path in the box just leaves the dialog at its default folder
-            End Try
-            If Dlg.ShowDialog(Me) = System.Windows.Forms.DialogResult.OK Then
-                TxtFilePath.Text = Dlg.FileName
-            End If
+            If Dlg.ShowDialog(Me) = System.Windows.Forms.DialogResult.OK Then TxtFilePath.Text = Dlg.FileName
         End Using
     End Sub
 
@@ -175,9 +162,6 @@ Public Class EditCommandLineForm
 
         If Name = "" Then
             ErrMsg &= "Please enter a name for this command line" & vbCrLf
-        ElseIf Name.IndexOfAny(System.IO.Path.GetInvalidFileNameChars) <> -1 Then
-            ' The name becomes the file name the command line is saved under.
-            ErrMsg &= "The name may not contain any of these characters: \ / : * ? "" < > |" & vbCrLf
         End If
         If FilePath = "" Then
             ErrMsg &= "Please enter the path of the program to run" & vbCrLf

@@ -10,7 +10,7 @@ Public Class EngineTests
         Return New Column(DBProviders.MSSQLServer, Name, Type, Key, Size, Key, Not Key, False, "", "")
     End Function
 
-    Private Shared Function Tbl(ByVal Name As String, ByVal ParamArray Columns() As Column) As Table
+    Friend Shared Function Tbl(ByVal Name As String, ByVal ParamArray Columns() As Column) As Table
         Dim T As New Table(Name)
         T.Owner = "dbo"
         T.Columns.AddRange(Columns)
@@ -26,7 +26,7 @@ Public Class EngineTests
         Return E
     End Function
 
-    Private Shared Function Find(ByVal Inspector As BaseInspector, ByVal Description As String) As SqlCommand
+    Friend Shared Function Find(ByVal Inspector As BaseInspector, ByVal Description As String) As SqlCommand
         For Each Cmd As SqlCommand In Inspector.PendingSql
             If Cmd.Description = Description Then Return Cmd
         Next

@@ -9,27 +9,13 @@ Public Class InspectorTests
         Return New Column(Provider, Name, Type, Key, Size, False, Nullable, False, "", "")
     End Function
 
-    Private Shared Function Tbl(ByVal Name As String, ByVal ParamArray Columns() As Column) As Table
-        Dim T As New Table(Name)
-        T.Owner = "dbo"
-        T.Columns.AddRange(Columns)
-        Return T
-    End Function
-
-    Private Shared Function Find(ByVal Inspector As BaseInspector, ByVal Description As String) As SqlCommand
-        For Each Cmd As SqlCommand In Inspector.PendingSql
-            If Cmd.Description = Description Then Return Cmd
-        Next
-        Return Nothing
-    End Function
-
     <Fact>
     Public Sub ColumnMatchesComparesWhatBothProvidersShare()
         Dim Note As Column = Col("Note", ColumnTypes.varchar, 50)
         Dim Price As Column = Col("Price", ColumnTypes.decimal, 9)
         Price.Precision = 10
         Price.Scale = 2
-        Dim T As Table = Tbl("Orders", Note, Price)
+        Dim T As Table = EngineTests.Tbl("Orders", Note, Price)
 
         Assert.Same(Note, T.ColumnMatches(Col("NOTE", ColumnTypes.varchar, 50)))
         Assert.Null(T.ColumnMatches(Col("Note", ColumnTypes.varchar, 50, Nullable:=True)))
@@ -66,17 +52,17 @@ Public Class InspectorTests
     Public Sub CompareReplacesChangedKeysAndIndexes()
         Dim E As Engine = EngineTests.SqlServerEngine(New MSSqlServer(), New MSSqlServer())
         With E.Inspector1
-            .Tables.Add(Tbl("Orders", Col("Id", ColumnTypes.int, 4, Key:=True), Col("Code", ColumnTypes.varchar, 10, Key:=True)))
-            .Tables.Add(Tbl("Customers", Col("Id", ColumnTypes.int, 4, Key:=True)))
-            .Tables.Add(Tbl("Order Items", Col("Id", ColumnTypes.int, 4, Key:=True)))
+            .Tables.Add(EngineTests.Tbl("Orders", Col("Id", ColumnTypes.int, 4, Key:=True), Col("Code", ColumnTypes.varchar, 10, Key:=True)))
+            .Tables.Add(EngineTests.Tbl("Customers", Col("Id", ColumnTypes.int, 4, Key:=True)))
+            .Tables.Add(EngineTests.Tbl("Order Items", Col("Id", ColumnTypes.int, 4, Key:=True)))
             .PrimaryKeys.Add(New Index("Orders", "PK_Orders", True))
             .PrimaryKeys.Add(New Index("Customers", "PK_Customers", True))
             .Indexes.Add(New Index("Orders", "IX_Code", False, True, False, False, New ArrayList({"Code"})))
             .Indexes.Add(New Index("Customers", "IX_Id", False, True, False, False, New ArrayList({"Id"})))
         End With
         With E.Inspector2
-            .Tables.Add(Tbl("Orders", Col("Id", ColumnTypes.int, 4, Key:=True), Col("Code", ColumnTypes.varchar, 10)))
-            .Tables.Add(Tbl("Customers", Col("Id", ColumnTypes.int, 4, Key:=True)))
+            .Tables.Add(EngineTests.Tbl("Orders", Col("Id", ColumnTypes.int, 4, Key:=True), Col("Code", ColumnTypes.varchar, 10)))
+            .Tables.Add(EngineTests.Tbl("Customers", Col("Id", ColumnTypes.int, 4, Key:=True)))
             .PrimaryKeys.Add(New Index("Orders", "PK_Orders", True))
             .PrimaryKeys.Add(New Index("Customers", "PK_Customers", True))
             .Indexes.Add(New Index("Orders", "IX_Code", True, False, False, False, New ArrayList({"Code"})))
@@ -85,21 +71,21 @@ Public Class InspectorTests
 
         E.Compare(True)
 
-        Dim Key As SqlCommand = Find(E.Inspector2, "Update Orders primary key")
+        Dim Key As SqlCommand = EngineTests.Find(E.Inspector2, "Update Orders primary key")
         Assert.Equal(SqlCommand.SqlCommandTypes.UpdatePrimaryKey, Key.Type)
         Assert.Equal(New Object() {"ALTER TABLE [dbo].[Orders] DROP CONSTRAINT PK_Orders;", "ALTER TABLE [dbo].[Orders] ADD CONSTRAINT PK_Orders PRIMARY KEY([id],[code]);"}, Key.SQL.ToArray())
         Assert.Equal("The current key is PK_Orders", Key.DescriptionOfCurrentObject.ToString())
-        Dim NewKey As SqlCommand = Find(E.Inspector2, "Create Order Items primary key")
+        Dim NewKey As SqlCommand = EngineTests.Find(E.Inspector2, "Create Order Items primary key")
         Assert.Equal(SqlCommand.SqlCommandTypes.CreatePrimaryKey, NewKey.Type)
         Assert.Equal("PK_Order_Items", NewKey.ObjectName)
         Assert.Equal(New Object() {"ALTER TABLE [dbo].[Order Items] ADD CONSTRAINT PK_Order_Items PRIMARY KEY([id]);"}, NewKey.SQL.ToArray())
 
-        Dim Rebuilt As SqlCommand = Find(E.Inspector2, "Update index Orders.IX_Code")
+        Dim Rebuilt As SqlCommand = EngineTests.Find(E.Inspector2, "Update index Orders.IX_Code")
         Assert.Equal(New Object() {"DROP INDEX [Orders].[IX_Code]", "CREATE NONCLUSTERED INDEX [IX_Code] ON [Orders] ([Code])"}, Rebuilt.SQL.ToArray())
         Assert.Equal("CREATE CLUSTERED INDEX [IX_Code] ON [Orders] ([Code])", Rebuilt.DescriptionOfCurrentObject.ToString())
         ' Customers is the same on both sides; the new table is created, so 4 commands in all.
         Assert.Equal(4, E.Inspector2.PendingSql.Count)
-        Assert.NotNull(Find(E.Inspector2, "Create table Order Items"))
+        Assert.NotNull(EngineTests.Find(E.Inspector2, "Create table Order Items"))
     End Sub
 
     <Fact>
@@ -116,11 +102,11 @@ Public Class InspectorTests
         E.Compare(True)
 
         Assert.Equal(2, E.Inspector2.PendingSql.Count)
-        Dim Trig As SqlCommand = Find(E.Inspector2, "Update trigger tAudit")
+        Dim Trig As SqlCommand = EngineTests.Find(E.Inspector2, "Update trigger tAudit")
         Assert.Equal(SqlCommand.SqlCommandTypes.UpdateTrigger, Trig.Type)
         Assert.Equal("ALTER TRIGGER tAudit on Orders for insert as select 1", Trig.SQL(0))
         Assert.Equal("create trigger tAudit on Orders for update as select 1", Trig.DescriptionOfCurrentObject.ToString())
-        Dim Func As SqlCommand = Find(E.Inspector2, "Create function fNew")
+        Dim Func As SqlCommand = EngineTests.Find(E.Inspector2, "Create function fNew")
         Assert.Equal(SqlCommand.SqlCommandTypes.CreateFunction, Func.Type)
         Assert.Equal(New Object() {"CREATE FUNCTION fNew() RETURNS INT AS BEGIN RETURN 1 END"}, Func.SQL.ToArray())
         Assert.Equal("", Func.DescriptionOfCurrentObject.ToString())
@@ -138,7 +124,7 @@ Public Class InspectorTests
         Dim Id As New Column(DBProviders.MSSQLServer, "Id", ColumnTypes.int, True, 4, True, True, False, "", "")
         Assert.Equal("Id INT IDENTITY NOT NULL ", I.GetDBColumnDescription(Id))
 
-        Dim Orders As Table = Tbl("Orders")
+        Dim Orders As Table = EngineTests.Tbl("Orders")
         Dim Source As New Column(DBProviders.MSSQLServer, "Qty", ColumnTypes.smallint, False, 2, False, False, True, "(1)", "")
         Dim Destination As New Column(DBProviders.MSSQLServer, "Qty", ColumnTypes.int, False, 4, False, False, True, "(0)", "DF_Orders_Qty")
         Dim Alter As New SqlCommand(SqlCommand.SqlCommandTypes.UpdateColumn, "Qty", "Update column Orders.Qty")
@@ -212,7 +198,7 @@ Public Class InspectorTests
 
         Dim Destination As BaseInspector = MirrorCountries(New CountriesServer(NZ, CI), New CountriesServer(NZ))
         Assert.Equal(1, Destination.PendingSql.Count)
-        Dim Mirror As SqlCommand = Find(Destination, "Mirror data in Countries table")
+        Dim Mirror As SqlCommand = EngineTests.Find(Destination, "Mirror data in Countries table")
         Assert.Equal(SqlCommand.SqlCommandTypes.MirrorData, Mirror.Type)
         Assert.Equal(New Object() {
             "delete from [dbo].[Countries]",

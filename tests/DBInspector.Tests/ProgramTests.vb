@@ -132,6 +132,9 @@ Public Class ProgramTests
         Dim Mdb As String = Path.GetTempFileName()
         Dialogs(Sub() F.Source.BtnBrowseFile.PerformClick(), Function(Dlg) ChooseFile(Dlg, Mdb))
         Assert.Equal(Mdb, F.Source.MsAccess_File.Text)
+        Dialogs(Sub() F.Destination.BtnBrowseWorkGroup.PerformClick(), Function(Dlg) ChooseFile(Dlg, Mdb))
+        Assert.Equal(Mdb, F.Destination.MsAccess_WorkGroup.Text)
+        Assert.Equal("", F.Destination.MsAccess_File.Text)
     End Sub
 
     <Fact>
@@ -142,6 +145,7 @@ Public Class ProgramTests
         Assert.Equal(New String() {"Create table customers"}, Texts(F.LstDestination))
         Assert.Equal(0, F.TabResults.SelectedIndex)
         Assert.True(F.GBResults.Visible)
+        Assert.Contains("Checking views...", F.TxtTrace.Text)
 
         SetProperty(F, "IsRunning", True)
         Invoke(F, "Console_KeyDown", F, New KeyEventArgs(Keys.Escape))
@@ -352,6 +356,32 @@ Public Class ProgramTests
         Dim WinMerge As New CommandLine With {.DefaultCommandLine = True, .FriendlyName = "WinMerge", .FilePath = "/nowhere/WinMergeU.exe", .ApplicationName = "WinMerge"}
         DBInspector.Global.CommandLines.Add(WinMerge)
         Assert.Equal(New String() {"WinMerge"}, Dialogs(Sub() Invoke(F, "RunCommand", WinMerge)).ToArray)
+    End Sub
+
+    <Fact>
+    Public Sub J14_TheEditorDeletesAndStopsAtFiveCommandLines()
+        F = StartApp()
+        For I As Integer = 1 To 5
+            DBInspector.Global.CommandLines.Add(New CommandLine With {.FriendlyName = "Tool" & I, .FilePath = "/bin/true"})
+        Next
+        Invoke(F, "SaveCommandLinesToDisk")
+        Dim Stage As Integer
+        Dim Seen As List(Of String) = Dialogs(Sub() F.MIEditCommandLines.PerformClick(),
+                                              Function(Dlg)
+                                                  Dim Editor As ViewCommandLinesForm = TryCast(Dlg, ViewCommandLinesForm)
+                                                  If Editor Is Nothing Then Return ClickButton(Dlg, "OK") OrElse ClickButton(Dlg, "Yes")
+                                                  If Application.OpenForms.Cast(Of Form).Count(Function(O) O.Modal AndAlso O.Visible) > 1 Then Return False
+                                                  Stage += 1
+                                                  If Stage = 1 Then Return Not ClickButton(Editor, "New")
+                                                  If Stage = 2 Then
+                                                      Editor.LstRules.Items(0).Selected = True
+                                                      Return Not ClickButton(Editor, "Delete")
+                                                  End If
+                                                  Return ClickButton(Editor, "Close")
+                                              End Function)
+        Assert.Equal(3, Seen.Count)
+        Assert.False(File.Exists(Path.Combine(Home.FullName, "commands", "Tool1.bbs")))
+        Assert.Equal(4, F.BtnCommandLine.DropDownMenu.MenuItems.Count)
     End Sub
 
     <Fact>
