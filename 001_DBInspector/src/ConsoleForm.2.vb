@@ -276,11 +276,11 @@ Partial Public Class ConsoleForm
         Me.TabOptions.Controls.Add(Me.TPCommandLine)
         Me.TabOptions.Location = New Point(4, 74)
         Me.TabOptions.Name = "TabOptions"
-        Me.TabOptions.Size = New Size(976, 260)
+        Me.TabOptions.Size = New Size(976, 210)
         Me.TPConnection.Controls.Add(Me.Source)
         Me.TPConnection.Controls.Add(Me.Destination)
         Me.TPConnection.Name = "TPConnection"
-        Me.TPConnection.Size = New Size(968, 234)
+        Me.TPConnection.Size = New Size(968, 184)
         Me.TPConnection.Text = "Connection"
         Me.Source.Heading = "Source"
         Me.Source.Location = New Point(4, 4)
@@ -295,12 +295,12 @@ Partial Public Class ConsoleForm
         Me.TPMappingTables.Controls.Add(Me.LblMappingsMsg)
         Me.TPMappingTables.Controls.Add(Me.BtnLoadMappings)
         Me.TPMappingTables.Name = "TPMappingTables"
-        Me.TPMappingTables.Size = New Size(968, 234)
+        Me.TPMappingTables.Size = New Size(968, 184)
         Me.TPMappingTables.Text = "Mapping Tables"
         Me.ViewMappingsControl1.Anchor = TBLR
         Me.ViewMappingsControl1.Location = New Point(4, 4)
         Me.ViewMappingsControl1.Name = "ViewMappingsControl1"
-        Me.ViewMappingsControl1.Size = New Size(960, 226)
+        Me.ViewMappingsControl1.Size = New Size(960, 176)
         Me.LblMappingsMsg.Location = New Point(8, 12)
         Me.LblMappingsMsg.Name = "LblMappingsMsg"
         Me.LblMappingsMsg.Size = New Size(700, 20)
@@ -312,22 +312,22 @@ Partial Public Class ConsoleForm
         Me.BtnLoadMappings.Text = "Load tables"
         Me.TPRules.Controls.Add(Me.ViewRulesControl1)
         Me.TPRules.Name = "TPRules"
-        Me.TPRules.Size = New Size(968, 234)
+        Me.TPRules.Size = New Size(968, 184)
         Me.TPRules.Text = "Rules"
         Me.ViewRulesControl1.Dock = System.Windows.Forms.DockStyle.Fill
         Me.ViewRulesControl1.Name = "ViewRulesControl1"
         Me.TPCommandLine.Controls.Add(Me.TxtCommandLineInfo)
         Me.TPCommandLine.Controls.Add(Me.BtnCreateCommandLine)
         Me.TPCommandLine.Name = "TPCommandLine"
-        Me.TPCommandLine.Size = New Size(968, 234)
+        Me.TPCommandLine.Size = New Size(968, 184)
         Me.TPCommandLine.Text = "Command Line"
         Me.TxtCommandLineInfo.Anchor = TBLR
         Me.TxtCommandLineInfo.Location = New Point(4, 4)
         Me.TxtCommandLineInfo.Name = "TxtCommandLineInfo"
         Me.TxtCommandLineInfo.ReadOnly = True
-        Me.TxtCommandLineInfo.Size = New Size(960, 200)
+        Me.TxtCommandLineInfo.Size = New Size(960, 150)
         Me.BtnCreateCommandLine.Anchor = BL
-        Me.BtnCreateCommandLine.Location = New Point(4, 210)
+        Me.BtnCreateCommandLine.Location = New Point(4, 160)
         Me.BtnCreateCommandLine.Name = "BtnCreateCommandLine"
         Me.BtnCreateCommandLine.Size = New Size(400, 20)
         Me.BtnCreateCommandLine.TabStop = True
@@ -337,7 +337,7 @@ Partial Public Class ConsoleForm
         Me.GBResults.Controls.Add(Me.TabResults)
         Me.GBResults.Controls.Add(Me.ToolBar1)
         Me.GBResults.Controls.Add(Me.TxtPreview)
-        Me.GBResults.Location = New Point(4, 338)
+        Me.GBResults.Location = New Point(4, 288)
         Me.GBResults.Name = "GBResults"
         Me.GBResults.Size = New Size(976, 330)
         Me.GBResults.TabStop = False
@@ -492,18 +492,18 @@ Partial Public Class ConsoleForm
         Me.TxtPreview.Size = New Size(422, 274)
         'TxtTrace
         Me.TxtTrace.Anchor = BLR
-        Me.TxtTrace.Location = New Point(4, 678)
+        Me.TxtTrace.Location = New Point(4, 628)
         Me.TxtTrace.Name = "TxtTrace"
         Me.TxtTrace.ReadOnly = True
-        Me.TxtTrace.Size = New Size(976, 78)
+        Me.TxtTrace.Size = New Size(976, 166)
         'ConsoleForm
-        Me.ClientSize = New Size(984, 762)
+        Me.ClientSize = New Size(984, 800)
         Me.Controls.Add(Me.TxtTrace)
         Me.Controls.Add(Me.GBResults)
         Me.Controls.Add(Me.TabOptions)
         Me.Controls.Add(Me.Panel1)
         Me.Menu = Me.MainMenu1
-        Me.MinimumSize = New Size(800, 780)
+        Me.MinimumSize = New Size(800, 800)
         Me.Name = "ConsoleForm"
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = "Database Inspector"
