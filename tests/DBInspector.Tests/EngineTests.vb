@@ -77,7 +77,7 @@ Public Class EngineTests
         Dim FileName As String = Path.Combine(Path.GetTempPath(), "dbinspector-test", "difference.sql")
         E.ScriptDifference(FileName)
         Dim Script As String = File.ReadAllText(FileName)
-        Assert.StartsWith("/*" & vbCrLf & "Nightly", Script.Replace(vbLf, vbCrLf).Replace(vbCr & vbCr, vbCr))
+        Assert.StartsWith("/*" & Environment.NewLine & "Nightly" & vbCrLf, Script)
         Assert.Contains("ALTER VIEW vTotals as select 1 as a", Script)
         Assert.Contains("GO", Script)
         Assert.DoesNotContain("CREATE TABLE", Script)
