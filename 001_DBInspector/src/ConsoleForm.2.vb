@@ -301,6 +301,9 @@ Partial Public Class ConsoleForm
         Me.ViewMappingsControl1.Location = New Point(4, 4)
         Me.ViewMappingsControl1.Name = "ViewMappingsControl1"
         Me.ViewMappingsControl1.Size = New Size(960, 176)
+        ' Each link is sized to its whole text, on one line and clickable.
+        Me.ViewMappingsControl1.BtnDataTransportAgent.AutoSize = True
+        Me.ViewMappingsControl1.BtnReload.AutoSize = True
         Me.LblMappingsMsg.Location = New Point(8, 12)
         Me.LblMappingsMsg.Name = "LblMappingsMsg"
         Me.LblMappingsMsg.Size = New Size(700, 20)

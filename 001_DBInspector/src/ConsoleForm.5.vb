@@ -222,9 +222,7 @@ Partial Public Class ConsoleForm
         BtnCommandLine.Visible = False
       End If
       Me.BtnRunSql2.Enabled = True
-      ' Scripting is enabled only for Access profiles. This line requires CurrentProfile to be
-      ' set whenever a list has a selection.
-      Me.BtnScriptSql.Enabled = (CurrentProfile.Type = ConnectionSettings.ProfileTypes.MSAccess)
+      Me.BtnScriptSql.Enabled = True
 
       ' Preview, edit and command-line actions work on a single SqlCommand, so they are enabled
       ' only for exactly one selected item. Run and Script accept several items.

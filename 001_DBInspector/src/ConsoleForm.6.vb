@@ -152,10 +152,12 @@ Partial Public Class ConsoleForm
             Next
             Frm = New EditSqlForm(Output.ToString)
             Frm.ShowDialog()
-            ' Once the editor closes, however it was closed, all of the command's statements
+            ' Once the editor is closed with OK, all of the command's statements
             ' are replaced by the single block of editor text.
-            Sql.SQL.Clear()
-            Sql.SQL.Add(Frm.RTBSqlEditor.Text)
+            If Frm.IsSaved Then
+                Sql.SQL.Clear()
+                Sql.SQL.Add(Frm.RTBSqlEditor.Text)
+            End If
             ShowPreview(Sql)
         Catch ex As Exception
             MsgBox("Your sql could not be edited: " & ex.Message, MsgBoxStyle.OKOnly, "Sql Editor")

@@ -25,8 +25,6 @@ Namespace SydaRa.Forms
             Dim Lbl As New Label()
             Lbl.Name = "Highlight"
             Lbl.Text = Message
-            Lbl.AutoSize = True
-            Lbl.MaximumSize = New Size(300, 0)
             Lbl.Padding = New Padding(4)
             Lbl.BackColor = Color.LightYellow
             Lbl.ForeColor = Color.Black
@@ -36,7 +34,9 @@ Namespace SydaRa.Forms
 
             Dim Target As New Rectangle(0, 0, 0, 0)
             If Ctrl IsNot Nothing Then Target = New Rectangle(OffsetInForm(Frm, Ctrl), Ctrl.Size)
-            Dim Sz As Size = Lbl.GetPreferredSize(Size.Empty)
+            ' Wrapped at 300 pixels, the whole message sized in (padding and border around it).
+            Dim Sz As Size = TextRenderer.MeasureText(Message, Lbl.Font, New Size(300, 0), TextFormatFlags.WordBreak) + New Size(12, 12)
+            Lbl.Size = Sz
             Dim Pos As Point
             Select Case Align
                 Case HighlightAlign.Above, HighlightAlign.North

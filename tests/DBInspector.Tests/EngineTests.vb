@@ -39,6 +39,7 @@ Public Class EngineTests
         With E.Inspector1
             .Tables.Add(Tbl("Orders", Col("Id", ColumnTypes.int, 4, True), Col("Note", ColumnTypes.nvarchar, 50)))
             .Tables.Add(Tbl("Customers", Col("Email", ColumnTypes.varchar, 100)))
+            .Indexes.Add(New Index("Customers", "IX_Email", False, True, False, False, New ArrayList({"Email"})))
             .Views.Add(New View("vTotals", "create view vTotals as select 1 as a", 36))
             .StoredProcedures.Add(New StoredProcedure("pClean", "create procedure pClean as delete from Orders", 45))
         End With
@@ -66,6 +67,7 @@ Public Class EngineTests
         Assert.Equal(1, Ignored)
         Assert.Equal("ALTER TABLE [dbo].[Customers] ALTER COLUMN Email VARCHAR(100) NULL ;", Find(E.Inspector2, "Update column Customers.Email").SQL(0))
         Assert.Equal("ALTER VIEW vTotals as select 1 as a", Find(E.Inspector2, "Update view vTotals").SQL(0))
+        Assert.Equal(SqlCommand.SqlCommandTypes.CreateIndex, Find(E.Inspector2, "Create index Customers.IX_Email").Type)
         Dim Proc As SqlCommand = Find(E.Inspector2, "Update stored procedure pClean")
         Assert.Equal("ALTER PROCEDURE pClean as delete from Orders", Proc.SQL(0))
         Assert.Equal("CREATE PROCEDURE pClean as select 1", Proc.DescriptionOfCurrentObject.ToString())

@@ -59,7 +59,11 @@ Public Class ProgramTests
         Assert.StartsWith("Welcome", F.TxtPreview.Text)
         Assert.Contains("-help", F.TxtCommandLineInfo.Text)
         Assert.True(F.ToolBar1.Enabled)
-        Assert.StartsWith("You last checked for updates on", Find(Of Label)(F, "Highlight").Text)
+        Dim Balloon As Label = Find(Of Label)(F, "Highlight")
+        Assert.EndsWith("Regular checks are recommended here...", Balloon.Text)
+        Assert.True(F.ClientRectangle.Contains(Balloon.Bounds))
+        Dim Room As Drawing.Size = Balloon.ClientSize - New Drawing.Size(Balloon.Padding.Horizontal, Balloon.Padding.Vertical)
+        Assert.True(TextRenderer.MeasureText(Balloon.Text, Balloon.Font, New Drawing.Size(Room.Width, 0), TextFormatFlags.WordBreak).Height <= Room.Height, "The balloon cuts its message")
     End Sub
 
     <Fact>
@@ -158,6 +162,7 @@ Public Class ProgramTests
         MariaDB.Reset(SourceDatabase, "create table customers (id int)")
         F = StartApp()
         NewMariaDBProfile("MariaDB")
+        Assert.NotNull(F.Source.PBSearch.Image)
         Invoke(F.Source, "PBSearch_Click", F.Source.PBSearch, EventArgs.Empty)
         Assert.Equal(New String() {"Create table customers"}, Texts(F.LstSource))
         Assert.Equal(1, F.TabResults.SelectedIndex)
@@ -218,11 +223,16 @@ Public Class ProgramTests
         Invoices.Selected = True
         Assert.Contains("This command has already been run and encountered an error: " & vbLf & "Could not query database:", F.TxtPreview.Text.Replace(vbCr, ""))
 
-        Seen = Dialogs(Sub() Invoke(F, "ToolBar1_ButtonClick", F.ToolBar1, New ToolBarButtonClickEventArgs(F.BtnEditSql2)),
-                       Function(Dlg)
-                           DirectCast(Dlg, EditSqlForm).RTBSqlEditor.Text = "create table invoices (id int)"
-                           Return ClickButton(Dlg, "OK")
-                       End Function)
+        Dim Edit As Action = Sub() Invoke(F, "ToolBar1_ButtonClick", F.ToolBar1, New ToolBarButtonClickEventArgs(F.BtnEditSql2))
+        Dialogs(Edit, Function(Dlg)
+                          DirectCast(Dlg, EditSqlForm).RTBSqlEditor.Text = "drop table customers"
+                          Return ClickButton(Dlg, "Cancel")
+                      End Function)
+        Assert.StartsWith("CREATE TABLE [invoices](", DirectCast(Invoices.Tag, SqlCommand).SQL(0).ToString())
+        Dialogs(Edit, Function(Dlg)
+                          DirectCast(Dlg, EditSqlForm).RTBSqlEditor.Text = "create table invoices (id int)"
+                          Return ClickButton(Dlg, "OK")
+                      End Function)
         Assert.Equal(New String() {"create table invoices (id int)"}, DirectCast(Invoices.Tag, SqlCommand).SQL.Cast(Of String).ToArray())
         Invoices.Selected = True
         Assert.Empty(Dialogs(Sub() Invoke(F, "LstResults_DoubleClick", F.LstResults, EventArgs.Empty)))
@@ -237,6 +247,8 @@ Public Class ProgramTests
         Compare()
         Item(F.LstResults, "Create table invoices").Selected = True
         Assert.Equal(New String() {"Please Upgrade"}, Dialogs(Sub() F.MIScriptSql.PerformClick()).ToArray())
+        Assert.True(F.BtnScriptSql.Enabled)
+        Assert.Equal(New String() {"Please Upgrade"}, Dialogs(Sub() Invoke(F, "ToolBar1_ButtonClick", F.ToolBar1, New ToolBarButtonClickEventArgs(F.BtnScriptSql))).ToArray())
     End Sub
 
     Private Shared Function FillRule(ByVal Dlg As Form, ByVal Name As String, ByVal ObjectType As String, ByVal NameType As String, ByVal ObjectName As String, ByVal RuleType As String) As Boolean
@@ -298,6 +310,10 @@ Public Class ProgramTests
         Assert.Same(F.TPMappingTables, F.TabOptions.SelectedTab)
         Dim Tables As ListView = F.ViewMappingsControl1.LstTables
         Assert.Equal(New String() {"customers", "invoices"}, Texts(Tables))
+        For Each Link As LinkLabel In New LinkLabel() {F.ViewMappingsControl1.BtnReload, F.ViewMappingsControl1.BtnDataTransportAgent}
+            Assert.True(Link.Width >= Link.GetPreferredSize(Drawing.Size.Empty).Width, Link.Text & " is cut")
+            Assert.True(F.TPMappingTables.ClientRectangle.Contains(F.TPMappingTables.RectangleToClient(Link.RectangleToScreen(Link.ClientRectangle))))
+        Next
         Tables.Items(1).Selected = True
         F.BtnSaveSettings.PerformClick()
         Assert.Contains("<Name>invoices</Name>", File.ReadAllText(ProfileFile("MariaDB")))

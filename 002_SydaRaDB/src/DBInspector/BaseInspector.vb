@@ -364,7 +364,7 @@ Namespace DBInspector
                                         End If
                                     Else
                                         'need to create the index
-                                        SqlCmd = New DBEntities.SqlCommand(DBEntities.SqlCommand.SqlCommandTypes.UpdateIndex, Index.Name, "Create index " & Index.Table & "." & Index.Name, "")
+                                        SqlCmd = New DBEntities.SqlCommand(DBEntities.SqlCommand.SqlCommandTypes.CreateIndex, Index.Name, "Create index " & Index.Table & "." & Index.Name, "")
                                         GenerateCreateIndexSql(SqlCmd, Index, DestinationIndex)
                                     End If
 
