@@ -46,4 +46,13 @@ Public MustInherit Class BaseDatabase
     Public MustOverride Function FormatColumnName(ByVal ColumnName As String) As String
     Public MustOverride Function FormatFieldValue(ByVal FieldValue As String, ByVal FieldType As ColumnTypes) As String
 
+    ''' <summary>
+    ''' For the types FormatFieldValue writes without quotes: a number, a 0x binary literal, True or
+    ''' False is returned as it is, any other text as a quoted string (its quotes already doubled).
+    ''' </summary>
+    Protected Shared Function NumberOrQuoted(ByVal FieldValue As String) As String
+        If System.Text.RegularExpressions.Regex.IsMatch(FieldValue, "^\s*([-+]?([0-9]+\.?[0-9]*|\.[0-9]+)([eE][-+]?[0-9]+)?|0x[0-9a-fA-F]*|true|false)\s*$", System.Text.RegularExpressions.RegexOptions.IgnoreCase) Then Return FieldValue
+        Return "'" & FieldValue & "'"
+    End Function
+
 End Class

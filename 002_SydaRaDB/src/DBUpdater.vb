@@ -52,7 +52,8 @@ Public Class DBUpdater
 
         'Build up the query using Reflection
         For i As Integer = 2 To frame.GetFrame(1).GetMethod().GetParameters().Length - 1
-            Dim theType As String = Params(i).GetType().ToString
+            ' A parameter passed as Nothing is added as an empty string.
+            Dim theType As String = If(Params(i) Is Nothing, GetType(String), Params(i).GetType()).ToString
 
             Select Case theType
                 Case GetType(String).ToString
@@ -118,7 +119,7 @@ Public Class DBUpdater
         If Val = Nothing Then
             Fields.Item(Name) = "NULL"
         Else
-            Fields.Item(Name) = DateWrapperChar & Val.ToString("yyyy MM d HH:mm:ss") & DateWrapperChar
+            Fields.Item(Name) = DateWrapperChar & Val.ToString("yyyy-MM-dd HH:mm:ss", Globalization.CultureInfo.InvariantCulture) & DateWrapperChar
         End If
     End Sub
 
@@ -152,7 +153,7 @@ Public Class DBUpdater
         If Val = 0 Then
             Fields.Item(Name) = "NULL"
         Else
-            Fields.Item(Name) = Val.ToString
+            Fields.Item(Name) = Val.ToString(Globalization.CultureInfo.InvariantCulture)
         End If
     End Sub
 

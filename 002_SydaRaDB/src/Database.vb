@@ -87,6 +87,7 @@ Public Class Database
             Return Table
         Catch ex As Exception
             Trace.WriteLine(ex.ToString & " (" & SQL & ")")
+            Throw New Exception("Could not query database: " & ex.Message)
         End Try
     End Function
 
@@ -108,7 +109,7 @@ Public Class Database
         Catch e As Exception
             Throw New Exception("Could not query database: " & e.Message)
         Finally
-            Command.Dispose()
+            If Not Command Is Nothing Then Command.Dispose()
         End Try
     End Sub
 
@@ -126,7 +127,8 @@ Public Class Database
             Command.ExecuteNonQuery()
 
             If Not DBU.PrimaryKeyName = "" Then
-                strSql = "select max(" & DBU.PrimaryKeyName & ") from " & DBU.TableName
+                strSql = If(DBU.WhereClause = "", "select @@identity", "select max(" & DBU.PrimaryKeyName & ") from " & DBU.TableName & " where " & DBU.WhereClause)
+                Command.Dispose()
                 Command = New OleDbCommand(strSql, DBConn)
                 RunSQL = Command.ExecuteScalar()
             End If
@@ -134,7 +136,7 @@ Public Class Database
         Catch e As Exception
             Throw New Exception("Could not query database: " & e.Message)
         Finally
-            Command.Dispose()
+            If Not Command Is Nothing Then Command.Dispose()
         End Try
     End Function
 

@@ -177,8 +177,9 @@ Public Class MSSqlServer
                     scale = CType(dr("Scale"), Double)
                     size = CType(dr("fld_len"), Integer)
                     has_default = CType(dr("Has_Default"), Boolean)
-                    defaultvalue = CType(dr("Default_Value"), String)
-                    default_constraint_name = CType(dr("Default_Constraint_Name"), String)
+                    ' Both are null for a column without a default, and become "".
+                    defaultvalue = dr("Default_Value").ToString
+                    default_constraint_name = dr("Default_Constraint_Name").ToString
                     Dim datatype As String = CType(dr("data_type"), String)
                     Try
                         ' Enum.Parse is case-sensitive here. A type name that is not an exact
@@ -188,8 +189,9 @@ Public Class MSSqlServer
                         System.Diagnostics.Trace.WriteLine("Column " & dc.ColumnName & " has an unrecognised data type '" & datatype & "'", "error")
                     End Try
                     ' syscolumns.length counts bytes, and these types use two bytes per
-                    ' character. For example, a length of 100 becomes 50 characters.
-                    If coltype = ColumnTypes.nvarchar Or coltype = ColumnTypes.nchar Then size = CInt(size / 2)
+                    ' character. For example, a length of 100 becomes 50 characters. The -1 of
+                    ' nvarchar(max) stays -1.
+                    If (coltype = ColumnTypes.nvarchar Or coltype = ColumnTypes.nchar) And size <> -1 Then size = CInt(size / 2)
                     Exit For
                 End If
             Next
@@ -446,7 +448,7 @@ Public Class MSSqlServer
         Catch ex As Exception
             Throw New Exception("Could not query database: " & ex.Message)
         Finally
-            Cmd.Dispose()
+            If Not Cmd Is Nothing Then Cmd.Dispose()
         End Try
     End Sub
 
@@ -469,17 +471,18 @@ Public Class MSSqlServer
             End If
             Cmd = New SqlClient.SqlCommand(SQL, DBConn)
             Cmd.ExecuteNonQuery()
-            ' The key returned is the column's maximum after the statement, for updates as
-            ' well as inserts. When PrimaryKeyName is empty the function returns 0.
+            ' The key returned is the inserted row's identity, or for an update the key of the
+            ' row the WhereClause selects. When PrimaryKeyName is empty the function returns 0.
             If DBU.PrimaryKeyName <> "" Then
-                SQL = "select max(" & DBU.PrimaryKeyName & ") from " & DBU.TableName
+                SQL = If(DBU.WhereClause = "", "select @@identity", "select max(" & DBU.PrimaryKeyName & ") from " & DBU.TableName & " where " & DBU.WhereClause)
+                Cmd.Dispose()
                 Cmd = New SqlClient.SqlCommand(SQL, DBConn)
                 Return CInt(Cmd.ExecuteScalar)
             End If
         Catch ex As Exception
             Throw New Exception("Could not query database: " & ex.Message)
         Finally
-            Cmd.Dispose()
+            If Not Cmd Is Nothing Then Cmd.Dispose()
         End Try
     End Function
 
@@ -496,7 +499,7 @@ Public Class MSSqlServer
         Catch ex As Exception
             Throw New Exception("Could not query database: " & ex.Message)
         Finally
-            Cmd.Dispose()
+            If Not Cmd Is Nothing Then Cmd.Dispose()
         End Try
     End Sub
 
@@ -520,27 +523,25 @@ Public Class MSSqlServer
                 If d = Nothing Then
                     Return "NULL"
                 Else
-                    ' Uses a 12-hour clock with the culture's AM/PM designator, so 14:05
-                    ' becomes "02:05:00 PM". Designators written as "a.m." or "p.m." are
-                    ' shortened to "am" and "pm".
-                    Dim ud As String = "'" & d.ToString("yyyy-MM-dd hh:mm:ss tt") & "'"
+                    ' Uses a 24-hour clock whatever the culture, so 14:05 becomes "14:05:00".
+                    Dim ud As String = "'" & d.ToString("yyyy-MM-dd HH:mm:ss", Globalization.CultureInfo.InvariantCulture) & "'"
                     Return ud.Replace("a.m.", "am").Replace("p.m.", "pm")
                 End If
             Case ColumnTypes.bit
                 ' "true" and "false" in any case become 1 and 0. Any other text, such as "1",
-                ' passes through unchanged.
+                ' passes through as NumberOrQuoted gives it.
                 If FieldValue.ToLower = "false" Then
                     Return "0"
                 ElseIf FieldValue.ToLower = "true" Then
                     Return "1"
                 Else
-                    Return FieldValue
+                    Return NumberOrQuoted(FieldValue)
                 End If
-            ' These types are written without quotes.
+            ' These types are written without quotes when the value is a number.
             Case ColumnTypes.real, ColumnTypes.[decimal], ColumnTypes.image, ColumnTypes.bigint, ColumnTypes.[int], ColumnTypes.timestamp, ColumnTypes.float, ColumnTypes.sql_variant, ColumnTypes.tinyint, ColumnTypes.uniqueidentifier, ColumnTypes.varbinary, ColumnTypes.binary
-                Return FieldValue
+                Return NumberOrQuoted(FieldValue)
             Case Else
-                Return FieldValue
+                Return NumberOrQuoted(FieldValue)
         End Select
     End Function
 

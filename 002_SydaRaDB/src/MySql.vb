@@ -171,7 +171,7 @@ Public Class MySql
            Catch ex As Exception
                Throw New Exception("Could not query database: " & ex.Message)
            Finally
-               cmd.Dispose()
+               If Not cmd Is Nothing Then cmd.Dispose()
            End Try
        End Sub
 
@@ -188,26 +188,27 @@ Public Class MySql
                End If
                cmd = New OdbcCommand(SQL, DBConn)
                cmd.ExecuteNonQuery()
-               ' The returned ID is read from the highest key value after the statement has run.
-               ' With no PrimaryKeyName, 0 is returned.
+               ' The returned ID is the inserted row's LAST_INSERT_ID(), or for an update the key of
+               ' the row the WhereClause selects. With no PrimaryKeyName, 0 is returned.
                If DBU.PrimaryKeyName <> "" Then
-                   SQL = "select max(" & DBU.PrimaryKeyName & ") from " & DBU.TableName
+                   SQL = If(DBU.WhereClause = "", "select last_insert_id()", "select max(" & DBU.PrimaryKeyName & ") from " & DBU.TableName & " where " & DBU.WhereClause)
+                   cmd.Dispose()
                    cmd = New OdbcCommand(SQL, DBConn)
                    ID = CInt(cmd.ExecuteScalar)
                End If
            Catch ex As Exception
                Throw New Exception("Could not query database: " & ex.Message)
            Finally
-               cmd.Dispose()
+               If Not cmd Is Nothing Then cmd.Dispose()
            End Try
            Return ID
        End Function
 
        Overrides Function FormatColumnName(ByVal ColumnName As String) As String
            ' Surrounding brackets are trimmed first so a name that is already bracketed is not
-           ' wrapped twice. For example, [Name] stays [Name].
+           ' wrapped twice. For example, [Name] becomes `Name`.
            ColumnName = ColumnName.TrimStart("["c).TrimEnd("]"c)
-           FormatColumnName = "[" & ColumnName & "]"
+           FormatColumnName = "`" & ColumnName & "`"
        End Function
 
        Overrides Function FormatFieldValue(ByVal FieldValue As String, ByVal FieldType As SydaRa.DB.DBInspector.DBEntities.ColumnTypes) As String
@@ -220,21 +221,21 @@ Public Class MySql
                    Return "'" & FieldValue & "'"
                Case DBEntities.ColumnTypes.smalldatetime, DBEntities.ColumnTypes.datetime
                    Return "'" & FieldValue & "'"
-               ' Numeric, binary and other types are returned without quotes. The caller must
-               ' pass a value that is already valid SQL for them.
+               ' Numeric, binary and other types are returned without quotes when the value is a
+               ' number, a 0x literal, True or False; any other text is quoted.
                Case DBEntities.ColumnTypes.real, DBEntities.ColumnTypes.decimal, DBEntities.ColumnTypes.image, DBEntities.ColumnTypes.bigint, DBEntities.ColumnTypes.bit, DBEntities.ColumnTypes.int, DBEntities.ColumnTypes.smallint, DBEntities.ColumnTypes.timestamp, DBEntities.ColumnTypes.float, DBEntities.ColumnTypes.sql_variant, DBEntities.ColumnTypes.tinyint, DBEntities.ColumnTypes.uniqueidentifier, DBEntities.ColumnTypes.varbinary, DBEntities.ColumnTypes.binary
-                   Return FieldValue
+                   Return NumberOrQuoted(FieldValue)
                Case Else
-                   Return FieldValue
+                   Return NumberOrQuoted(FieldValue)
            End Select
        End Function
 
        Overrides Function FormatTableName(ByVal TableName As String, Optional ByVal OwnerName As String = "") As String
            ' The owner is placed before the table only when one is given. For example, "dbo" and
-           ' "t" give [dbo].[t].
-           FormatTableName = "[" & TableName.TrimStart("["c).TrimEnd("]"c) & "]"
+           ' "t" give `dbo`.`t`.
+           FormatTableName = "`" & TableName.TrimStart("["c).TrimEnd("]"c) & "`"
            If OwnerName <> "" Then
-               FormatTableName = "[" & OwnerName.TrimStart("["c).TrimEnd("]"c) & "]." & FormatTableName
+               FormatTableName = "`" & OwnerName.TrimStart("["c).TrimEnd("]"c) & "`." & FormatTableName
            End If
        End Function
 

@@ -42,10 +42,13 @@ Public Class ODBCDatabase
         ' FillSchema is ignored. Columns are built only from reader names and types, so PrimaryKey
         ' is never set and MaxLength stays -1.
         Dim DR As OdbcDataReader = DBCommand.ExecuteReader
-        Dim DT As DataTable = ConvertDataReaderToDataTable(DR)
-        DBCommand.Dispose()
-        DR.Close()
-        Return DT
+        Try
+            Dim DT As DataTable = ConvertDataReaderToDataTable(DR)
+            Return DT
+        Finally
+            DBCommand.Dispose()
+            DR.Close()
+        End Try
     End Function
     Public Overrides Function GetCmd(ByVal SQL As String) As System.Data.IDbCommand
         'Create a command (connection)
@@ -148,7 +151,7 @@ Public Class ODBCDatabase
                 ' passed through without reformatting.
                 Return "'" & FieldValue & "'"
             Case Else
-                Return FieldValue
+                Return NumberOrQuoted(FieldValue)
         End Select
     End Function
 

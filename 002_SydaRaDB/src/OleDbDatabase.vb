@@ -246,11 +246,11 @@ Public MustInherit Class OleDbDatabase
             DBCommand.ExecuteNonQuery()
             Dim newpk As Integer
             If DBU.PrimaryKeyName <> "" Then
-                ' This returns the column maximum after the statement, not necessarily the row
-                ' just written. After an update it is whatever the table maximum is. When
-                ' PrimaryKeyName is empty the result is 0, and on an empty table CInt of DBNull
-                ' throws, which is wrapped below.
-                SQL = "select max(" & DBU.PrimaryKeyName & ") from " & DBU.TableName
+                ' This returns the inserted row's identity, or after an update the key of the row
+                ' the WhereClause selects. When PrimaryKeyName is empty the result is 0, and when
+                ' no row is selected CInt of DBNull throws, which is wrapped below.
+                SQL = If(DBU.WhereClause = "", "select @@identity", "select max(" & DBU.PrimaryKeyName & ") from " & DBU.TableName & " where " & DBU.WhereClause)
+                DBCommand.Dispose()
                 DBCommand = New OleDb.OleDbCommand(SQL, DirectCast(DBConn(), OleDb.OleDbConnection))
                 newpk = CInt(DBCommand.ExecuteScalar)
             End If
@@ -289,12 +289,11 @@ Public MustInherit Class OleDbDatabase
                 Return "'" & FieldValue & "'"
             Case ColumnTypes.datetime, ColumnTypes.smalldatetime
                 ' Access date literal. CDate parses with the current culture and throws when the
-                ' text is not a date. h is a 12-hour value and t is the first letter of the AM/PM
-                ' designator.
-                Return "#" & CDate(FieldValue).ToString("yyyy-MM-dd h:mm:ss t") & "#"
+                ' text is not a date. The time is written on a 24-hour clock whatever the culture.
+                Return "#" & CDate(FieldValue).ToString("yyyy-MM-dd H:mm:ss", Globalization.CultureInfo.InvariantCulture) & "#"
             Case Else
-                ' Every other type is inserted exactly as given, without quotes.
-                Return FieldValue
+                ' Every other type is inserted without quotes when it is a number, True or False.
+                Return NumberOrQuoted(FieldValue)
         End Select
     End Function
 

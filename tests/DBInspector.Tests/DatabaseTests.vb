@@ -27,8 +27,16 @@ Public Class DatabaseTests
         Assert.Equal("INSERT INTO people(name) VALUES (True)", U.InsertSQL())
         U.AddField("name", 0.0)
         Assert.Equal("INSERT INTO people(name) VALUES (NULL)", U.InsertSQL())
-        U.AddField("name", 2.5)
-        Assert.Equal("INSERT INTO people(name) VALUES (2.5)", U.InsertSQL())
+        Dim Culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            U.AddField("name", 2.5)
+            Assert.Equal("INSERT INTO people(name) VALUES (2.5)", U.InsertSQL())
+            U.AddField("name", New Date(2024, 3, 5, 14, 5, 0))
+            Assert.Equal("INSERT INTO people(name) VALUES ('2024-03-05 14:05:00')", U.InsertSQL())
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = Culture
+        End Try
         U.AddField("name", Date.MinValue)
         Assert.Equal("INSERT INTO people(name) VALUES (NULL)", U.InsertSQL())
 
@@ -41,17 +49,27 @@ Public Class DatabaseTests
         Bracketed.WrapFieldsInBrackets = True
         Bracketed.AddField("[Full Name]", "y")
         Assert.Equal("INSERT INTO people([Full Name]) VALUES ('y')", Bracketed.InsertSQL())
+
+        ' Sql Server isn't here, so the insert fails on its closed connection, after the SQL is built.
+        Dim Failure As Exception = Assert.Throws(Of Exception)(Sub() UpdatePeople(New SqlClient.SqlConnection(), 0, Nothing))
+        Assert.StartsWith("SQL failed (INSERT INTO People(Name) VALUES (''))", Failure.Message)
     End Sub
+
+    <Runtime.CompilerServices.MethodImpl(Runtime.CompilerServices.MethodImplOptions.NoInlining)>
+    Private Shared Function UpdatePeople(ByVal Conn As SqlClient.SqlConnection, ByVal PeopleID As Integer, ByVal Name As String) As Integer
+        Return DBUpdater.ReflectSQLClient(New Object() {Conn, PeopleID, Name})
+    End Function
 
     <Fact>
     Public Sub MySqlRunsDBUpdaterAndReturnsTheKey()
-        MariaDB.Reset(SourceDatabase, "create table people (id int auto_increment primary key, name varchar(50), active bit, score double)")
+        MariaDB.Reset(SourceDatabase, "create table people (id int auto_increment primary key, name varchar(50), active bit, score double, seen datetime)")
         Using DB As MySql = MariaDB.Open(SourceDatabase)
             DB.OpenConnection()
             Dim Ann As New DBUpdater("people", "id", "'", True)
             Ann.AddField("name", "Ann O'Neil")
             Ann.AddField("active", True)
             Ann.AddField("score", 0.0)
+            Ann.AddField("seen", New Date(2024, 3, 5, 14, 5, 0))
             Assert.Equal(1, DB.RunSQL(Ann))
             Dim Bob As New DBUpdater("people", "id", "'", True)
             Bob.AddField("name", "Bob")
@@ -63,9 +81,9 @@ Public Class DatabaseTests
             Dim Fix As New DBUpdater("people", "id", "'", True)
             Fix.AddField("score", 4.5)
             Fix.WhereClause = "id=1"
-            Assert.Equal(3, DB.RunSQL(Fix)) ' the highest key, not the updated row's
-            Dim Ann1 As DataRow = DB.GetDT("select name, active, score from people where id=1").Rows(0)
-            Assert.Equal(New Object() {"Ann O'Neil", True, 4.5}, Ann1.ItemArray)
+            Assert.Equal(1, DB.RunSQL(Fix)) ' the updated row's key, not the highest
+            Dim Ann1 As DataRow = DB.GetDT("select name, active, score, seen from people where id=1").Rows(0)
+            Assert.Equal(New Object() {"Ann O'Neil", True, 4.5, New Date(2024, 3, 5, 14, 5, 0)}, Ann1.ItemArray)
             Assert.Equal(DBNull.Value, DB.GetScalar("select score from people where id=2"))
         End Using
     End Sub
@@ -83,7 +101,7 @@ Public Class DatabaseTests
             Assert.Equal(New Object() {"", "towns"}, Tables.Rows(1).ItemArray)
             Assert.Equal(2, Tables.Rows.Count)
 
-            Assert.Equal(2L, DB.GetScalar("select count(*) from towns"))
+            Assert.Equal(2L, DB.GetScalar("select count(*) from " & DB.FormatTableName("towns")))
             Dim Towns As DataTable = DB.GetDT("select id, name from towns order by id", True)
             Assert.Equal("Hastings", Towns.Rows(1)("name"))
             Assert.Equal(New DataColumn() {Towns.Columns("id")}, Towns.PrimaryKey)
@@ -142,12 +160,13 @@ Public Class DatabaseTests
     <Fact>
     Public Sub MySqlFormatsNamesAndValues()
         Dim DB As New MySql()
-        Assert.Equal("[towns]", DB.FormatTableName("[towns]"))
-        Assert.Equal("[geo].[towns]", DB.FormatTableName("towns", "[geo]"))
-        Assert.Equal("[name]", DB.FormatColumnName("[name]"))
+        Assert.Equal("`towns`", DB.FormatTableName("[towns]"))
+        Assert.Equal("`geo`.`towns`", DB.FormatTableName("towns", "[geo]"))
+        Assert.Equal("`name`", DB.FormatColumnName("[name]"))
         Assert.Equal("'O''Brien \\ Co'", DB.FormatFieldValue("O'Brien \ Co", ColumnTypes.varchar))
         Assert.Equal("'2024-03-05 14:05'", DB.FormatFieldValue("2024-03-05 14:05", ColumnTypes.datetime))
         Assert.Equal("12", DB.FormatFieldValue("12", ColumnTypes.int))
+        Assert.Equal("'n/a'", DB.FormatFieldValue("n/a", ColumnTypes.int))
     End Sub
 
     <Fact>
@@ -160,6 +179,7 @@ Public Class DatabaseTests
         Assert.Equal("'O''Brien \ Co'", DB.FormatFieldValue("O'Brien \ Co", ColumnTypes.nchar))
         Assert.Equal("'5/3/2024'", DB.FormatFieldValue("5/3/2024", ColumnTypes.smalldatetime))
         Assert.Equal("1.5", DB.FormatFieldValue("1.5", ColumnTypes.decimal))
+        Assert.Equal("'n/a'", DB.FormatFieldValue("n/a", ColumnTypes.decimal))
     End Sub
 
     <Fact>
@@ -169,12 +189,14 @@ Public Class DatabaseTests
         Assert.Equal("[dbo].[Orders]", DB.FormatTableName("Orders", "[dbo]"))
         Assert.Equal("[Name]", DB.FormatColumnName("[[Name]]"))
         Assert.Equal("'O''Brien'", DB.FormatFieldValue("O'Brien", ColumnTypes.ntext))
-        Assert.Equal("'2024-03-05 02:05:00 PM'", DB.FormatFieldValue("2024-03-05 14:05:00", ColumnTypes.datetime))
+        Assert.Equal("'2024-03-05 14:05:00'", DB.FormatFieldValue("2024-03-05 14:05:00", ColumnTypes.datetime))
         Assert.Equal("NULL", DB.FormatFieldValue("0001-01-01", ColumnTypes.smalldatetime))
         Assert.Equal("1", DB.FormatFieldValue("True", ColumnTypes.bit))
         Assert.Equal("0", DB.FormatFieldValue("FALSE", ColumnTypes.bit))
         Assert.Equal("1", DB.FormatFieldValue("1", ColumnTypes.bit))
         Assert.Equal("7", DB.FormatFieldValue("7", ColumnTypes.int))
+        Assert.Equal("'n/a'", DB.FormatFieldValue("n/a", ColumnTypes.int))
+        Assert.Equal("'yes'", DB.FormatFieldValue("yes", ColumnTypes.bit))
     End Sub
 
     <Fact>
@@ -183,8 +205,16 @@ Public Class DatabaseTests
         Assert.Equal("[Orders]", DB.FormatTableName("Orders", "dbo"))
         Assert.Equal("[Name]", DB.FormatColumnName("[Name]"))
         Assert.Equal("'O''Brien'", DB.FormatFieldValue("O'Brien", ColumnTypes.text))
-        Assert.Equal("#2024-03-05 2:05:00 P#", DB.FormatFieldValue("2024-03-05 14:05:00", ColumnTypes.datetime))
+        Assert.Equal("#2024-03-05 14:05:00#", DB.FormatFieldValue("2024-03-05 14:05:00", ColumnTypes.datetime))
         Assert.Equal("-3", DB.FormatFieldValue("-3", ColumnTypes.smallint))
+        Assert.Equal("'n/a'", DB.FormatFieldValue("n/a", ColumnTypes.smallint))
+    End Sub
+
+    <Fact>
+    Public Sub AccessDatabaseQueryFailureIsThrown()
+#Disable Warning BC40000
+        Assert.Throws(Of Exception)(Function() Database.GetDT(Nothing, "select 1"))
+#Enable Warning BC40000
     End Sub
 
 End Class

@@ -62,10 +62,10 @@ Public Class EngineTests
 
         Dim Create As SqlCommand = Find(E.Inspector2, "Create table Orders")
         Assert.StartsWith("CREATE TABLE [dbo].[Orders](", Create.SQL(0).ToString())
-        Assert.Contains("Id INT IDENTITY NOT NULL", Create.SQL(0).ToString())
+        Assert.Contains("[Id] INT IDENTITY NOT NULL", Create.SQL(0).ToString())
         Assert.True(Create.Ignore)
         Assert.Equal(1, Ignored)
-        Assert.Equal("ALTER TABLE [dbo].[Customers] ALTER COLUMN Email VARCHAR(100) NULL ;", Find(E.Inspector2, "Update column Customers.Email").SQL(0))
+        Assert.Equal("ALTER TABLE [dbo].[Customers] ALTER COLUMN [Email] VARCHAR(100) NULL ;", Find(E.Inspector2, "Update column Customers.Email").SQL(0))
         Assert.Equal("ALTER VIEW vTotals as select 1 as a", Find(E.Inspector2, "Update view vTotals").SQL(0))
         Assert.Equal(SqlCommand.SqlCommandTypes.CreateIndex, Find(E.Inspector2, "Create index Customers.IX_Email").Type)
         Dim Proc As SqlCommand = Find(E.Inspector2, "Update stored procedure pClean")
@@ -83,6 +83,32 @@ Public Class EngineTests
         Assert.Contains("ALTER VIEW vTotals as select 1 as a", Script)
         Assert.Contains("GO", Script)
         Assert.DoesNotContain("CREATE TABLE", Script)
+
+        ' A bare file name is written to the current folder.
+        Dim Current As String = Environment.CurrentDirectory
+        Environment.CurrentDirectory = Path.GetDirectoryName(FileName)
+        Try
+            E.ScriptDifference("bare.sql")
+        Finally
+            Environment.CurrentDirectory = Current
+        End Try
+        Assert.Equal(Script.Length, File.ReadAllText(Path.Combine(Path.GetDirectoryName(FileName), "bare.sql")).Length)
+    End Sub
+
+    <Fact>
+    Public Sub AccessCompareNotesViewsTheViewUses()
+        Dim E As New Engine
+        E.CurrentProfile = New Profile("Access", Date.Now)
+        E.CurrentProfile.Type = ConnectionSettings.ProfileTypes.MSAccess
+        E.Inspector1 = New MSAccessInspector(New MSAccess())
+        E.Inspector2 = New MSAccessInspector(New MSAccess())
+        E.Inspector1.Views.Add(New View("Orders (2024)", "create view [Orders (2024)] as select 1 as a", 44))
+        E.Inspector1.Views.Add(New View("Report", "create view Report as select * from [Orders (2024)]", 51))
+
+        E.Compare(True)
+
+        Assert.Contains(" - Orders (2024)", Find(E.Inspector2, "Create view Report").UserComment.ToString())
+        Assert.Equal("", Find(E.Inspector2, "Create view Orders (2024)").UserComment.ToString())
     End Sub
 
     <Fact>
@@ -95,6 +121,21 @@ Public Class EngineTests
         MariaDB.Fill(E.CurrentProfile.Source, SourceDatabase)
         MariaDB.Fill(E.CurrentProfile.Destination, DestinationDatabase)
 
+        ' A refused login is traced without its password.
+        E.CurrentProfile.Source.MySqlPassword = "not-the-password"
+        E.Connect(True, True)
+        Dim Log As New StringWriter
+        Dim Listener As New TextWriterTraceListener(Log)
+        Trace.Listeners.Add(Listener)
+        Try
+            E.LoadSource()
+        Finally
+            Trace.Listeners.Remove(Listener)
+        End Try
+        Assert.Contains("PASSWORD=*****;", Log.ToString())
+        Assert.DoesNotContain("not-the-password", Log.ToString())
+
+        E.CurrentProfile.Source.MySqlPassword = Password
         E.Connect(True, True)
         Assert.True(E.LoadSource())
         Assert.True(E.LoadDestination())

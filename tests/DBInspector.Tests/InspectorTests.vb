@@ -86,6 +86,8 @@ Public Class InspectorTests
         ' Customers is the same on both sides; the new table is created, so 4 commands in all.
         Assert.Equal(4, E.Inspector2.PendingSql.Count)
         Assert.NotNull(EngineTests.Find(E.Inspector2, "Create table Order Items"))
+        E.Compare(True)
+        Assert.Equal(4, E.Inspector2.PendingSql.Count)
     End Sub
 
     <Fact>
@@ -98,10 +100,12 @@ Public Class InspectorTests
         E.Inspector1.Triggers.Add(New Trigger("tAudit", "create trigger tAudit on Orders for insert as select 1", 52))
         E.Inspector2.Triggers.Add(New Trigger("tAudit", "create trigger tAudit on Orders for update as select 1", 52))
         E.Inspector1.Functions.Add(New UserDefinedFunction("fNew", "CREATE FUNCTION fNew() RETURNS INT AS BEGIN RETURN 1 END", 55))
+        E.Inspector1.StoredProcedures.Add(New StoredProcedure("pShort", "create proc pShort as select 1", 30))
 
         E.Compare(True)
 
-        Assert.Equal(2, E.Inspector2.PendingSql.Count)
+        Assert.Equal(SqlCommand.SqlCommandTypes.CreateStoredProcedure, EngineTests.Find(E.Inspector2, "Create stored procedure pShort").Type)
+        Assert.Equal(3, E.Inspector2.PendingSql.Count)
         Dim Trig As SqlCommand = EngineTests.Find(E.Inspector2, "Update trigger tAudit")
         Assert.Equal(SqlCommand.SqlCommandTypes.UpdateTrigger, Trig.Type)
         Assert.Equal("ALTER TRIGGER tAudit on Orders for insert as select 1", Trig.SQL(0))
@@ -115,32 +119,75 @@ Public Class InspectorTests
     <Fact>
     Public Sub SqlServerDescribesColumnsAndReplacesDefaults()
         Dim I As New MSSqlInspector(New MSSqlServer())
-        Assert.Equal("Email VARCHAR(100) NULL ", I.GetDBColumnDescription(Col("Email", ColumnTypes.varchar, 100, Nullable:=True)))
+        Assert.Equal("[Email] VARCHAR(100) NULL ", I.GetDBColumnDescription(Col("Email", ColumnTypes.varchar, 100, Nullable:=True)))
         Dim Price As Column = Col("Price", ColumnTypes.decimal, 9)
-        Assert.Equal("Price DECIMAL NOT NULL ", I.GetDBColumnDescription(Price))
+        Assert.Equal("[Price] DECIMAL NOT NULL ", I.GetDBColumnDescription(Price))
         Price.Precision = 10
         Price.Scale = 2
-        Assert.Equal("Price DECIMAL(10,2) NOT NULL ", I.GetDBColumnDescription(Price))
+        Assert.Equal("[Price] DECIMAL(10,2) NOT NULL ", I.GetDBColumnDescription(Price))
         Dim Id As New Column(DBProviders.MSSQLServer, "Id", ColumnTypes.int, True, 4, True, True, False, "", "")
-        Assert.Equal("Id INT IDENTITY NOT NULL ", I.GetDBColumnDescription(Id))
+        Assert.Equal("[Id] INT IDENTITY NOT NULL ", I.GetDBColumnDescription(Id))
 
         Dim Orders As Table = EngineTests.Tbl("Orders")
-        Dim Source As New Column(DBProviders.MSSQLServer, "Qty", ColumnTypes.smallint, False, 2, False, False, True, "(1)", "")
+        Dim Source As New Column(DBProviders.MSSQLServer, "Qty", ColumnTypes.smallint, False, 2, False, False, True, "(1)", "DF_Orders_Qty1")
         Dim Destination As New Column(DBProviders.MSSQLServer, "Qty", ColumnTypes.int, False, 4, False, False, True, "(0)", "DF_Orders_Qty")
         Dim Alter As New SqlCommand(SqlCommand.SqlCommandTypes.UpdateColumn, "Qty", "Update column Orders.Qty")
         I.GenerateAlterColumnSQL(Alter, Orders, Source, Destination)
         Assert.Equal(New Object() {
-            "ALTER TABLE [dbo].[Orders] DROP CONSTRAINT [Qty]",
-            "ALTER TABLE [dbo].[Orders] ALTER COLUMN Qty SMALLINT NOT NULL ;",
-            "ALTER TABLE [dbo].[Orders] ADD CONSTRAINT [Qty] DEFAULT (1) FOR [Qty]"}, Alter.SQL.ToArray())
+            "ALTER TABLE [dbo].[Orders] DROP CONSTRAINT [DF_Orders_Qty]",
+            "ALTER TABLE [dbo].[Orders] ALTER COLUMN [Qty] SMALLINT NOT NULL ;",
+            "ALTER TABLE [dbo].[Orders] ADD CONSTRAINT [DF_Orders_Qty1] DEFAULT (1) FOR [Qty]"}, Alter.SQL.ToArray())
         Dim NoDefaults As New SqlCommand(SqlCommand.SqlCommandTypes.UpdateColumn, "Qty", "Update column Orders.Qty")
         I.GenerateAlterColumnSQL(NoDefaults, Orders, Col("Qty", ColumnTypes.smallint, 2), Col("Qty", ColumnTypes.int, 4))
-        Assert.Equal(New Object() {"ALTER TABLE [dbo].[Orders] ALTER COLUMN Qty SMALLINT NOT NULL ;"}, NoDefaults.SQL.ToArray())
+        Assert.Equal(New Object() {"ALTER TABLE [dbo].[Orders] ALTER COLUMN [Qty] SMALLINT NOT NULL ;"}, NoDefaults.SQL.ToArray())
+    End Sub
+
+    ''' <summary>A Sql Server whose Notes table's schema and system rows are held in memory.</summary>
+    Private Class NotesServer
+        Inherits MSSqlServer
+
+        Public Overrides Function GetDT(ByVal SQL As String, Optional ByVal FillSchema As Boolean = False) As DataTable
+            Dim DT As New DataTable
+            If SQL = "select top 1 * from [dbo].[Notes]" Then
+                DT.Columns.Add("Id", GetType(Integer))
+                DT.Columns.Add("Body", GetType(String))
+                Return DT
+            End If
+            For Each Name As String In {"column_name", "data_type", "Prec", "Scale", "fld_len", "Has_Default", "Default_Value", "Default_Constraint_Name"}
+                DT.Columns.Add(Name, GetType(Object))
+            Next
+            DT.Rows.Add("Id", "int", 10, 0, 4, 1, "((0))", "DF_Notes_Id")
+            DT.Rows.Add("Body", "nvarchar", 0, 0, -1, 0, DBNull.Value, DBNull.Value)
+            Return DT
+        End Function
+    End Class
+
+    <Fact>
+    Public Sub SqlServerReadsColumnsWithAndWithoutDefaults()
+        Dim Columns As ArrayList = New NotesServer().db_GetColumns("Notes", "dbo")
+        Dim Id As Column = Columns(0)
+        Assert.True(Id.HasDefault)
+        Assert.Equal("[DF_Notes_Id]", Id.DefaultConstraintName(True))
+        Dim Body As Column = Columns(1)
+        Assert.Equal(ColumnTypes.nvarchar, Body.SQLColumnType)
+        Assert.False(Body.HasDefault)
+        Assert.Equal(-1L, Body.MaxLength)
     End Sub
 
     <Fact>
     Public Sub ProfileReadsTheCommandLine()
-        Dim P As Profile = Profile.LoadFromCommandLine({"-SourceServer", """db one""", "-sourcedatabase", "Sales", "-destinationserver", "db2", "-destinationdatabase", "Sales"}, True, True)
+        Dim Log As New StringWriter
+        Dim Listener As New TextWriterTraceListener(Log)
+        Trace.Listeners.Add(Listener)
+        Dim P As Profile
+        Try
+            P = Profile.LoadFromCommandLine({"-SourceServer", """db one""", "-sourcedatabase", "Sales", "-destinationserver", "db2", "-destinationdatabase", "Sales", "-sourceusername", "sa", "-sourcepassword", "s3cret"}, True, True)
+        Finally
+            Trace.Listeners.Remove(Listener)
+        End Try
+        Assert.Contains("-sourceusername sa -sourcepassword *****", Log.ToString())
+        Assert.DoesNotContain("s3cret", Log.ToString())
+        Assert.Equal("s3cret", P.Source.MsSqlPassword)
         Assert.Equal(ConnectionSettings.ProfileTypes.SqlServer, P.Type)
         Assert.Equal("db one", P.Source.MsSqlServer)
         Assert.Equal("db2", P.Destination.MsSqlServer)
@@ -167,7 +214,9 @@ Public Class InspectorTests
             Countries.Columns.Add("Name", GetType(String))
             Countries.Columns.Add("Population", GetType(Integer))
             For Each Row As String In Rows
-                Countries.Rows.Add(Row.Split("|"c))
+                Dim Values As New ArrayList(Row.Split("|"c))
+                If Values(2) = "" Then Values(2) = DBNull.Value
+                Countries.Rows.Add(Values.ToArray())
             Next
         End Sub
 
@@ -195,15 +244,17 @@ Public Class InspectorTests
     Public Sub CompareMirrorsMappedTablesMissingRows()
         Dim NZ As String = "NZ|New Zealand|5100000"
         Dim CI As String = "CI|Côte d'Ivoire|26000000"
+        Dim AQ As String = "AQ|Antarctica|"
 
-        Dim Destination As BaseInspector = MirrorCountries(New CountriesServer(NZ, CI), New CountriesServer(NZ))
+        Dim Destination As BaseInspector = MirrorCountries(New CountriesServer(NZ, CI, AQ), New CountriesServer(NZ))
         Assert.Equal(1, Destination.PendingSql.Count)
         Dim Mirror As SqlCommand = EngineTests.Find(Destination, "Mirror data in Countries table")
         Assert.Equal(SqlCommand.SqlCommandTypes.MirrorData, Mirror.Type)
         Assert.Equal(New Object() {
             "delete from [dbo].[Countries]",
             "insert into [dbo].[Countries]([code], [name], [population]) values ('NZ', 'New Zealand', 5100000)",
-            "insert into [dbo].[Countries]([code], [name], [population]) values ('CI', 'Côte d''Ivoire', 26000000)"}, Mirror.SQL.ToArray())
+            "insert into [dbo].[Countries]([code], [name], [population]) values ('CI', 'Côte d''Ivoire', 26000000)",
+            "insert into [dbo].[Countries]([code], [name], [population]) values ('AQ', 'Antarctica', NULL)"}, Mirror.SQL.ToArray())
 
         Assert.Empty(MirrorCountries(New CountriesServer(NZ), New CountriesServer(CI, NZ)).PendingSql)
     End Sub

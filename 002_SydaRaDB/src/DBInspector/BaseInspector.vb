@@ -120,12 +120,12 @@ Namespace DBInspector
         End Sub
 
         ''' <summary>
-        ''' Every run clears AbortRequested here, so an abort requested before a run starts is
-        ''' discarded.
+        ''' A run clears AbortRequested when it starts, so an abort requested between a threaded
+        ''' start and its worker thread is kept.
         ''' </summary>
         Private Sub Initialize()
+            If IsFinished Then AbortRequested = False
             IsFinished = False
-            AbortRequested = False
         End Sub
 
         ''' <summary>
@@ -178,7 +178,7 @@ Namespace DBInspector
 
                 Dim Table As DBEntities.Table
                 Dim DestinationTable As DBEntities.Table
-                PendingSql.Clear()
+                DatabaseToCopyInto.PendingSql.Clear()
 
                 Trace.WriteLine("Comparing tables", "info")
 
@@ -602,11 +602,12 @@ Namespace DBInspector
         Public Sub Load()
             Initialize()
             Dim bFail As Boolean = False
+            PrimaryKeys.Clear() : Indexes.Clear() : Views.Clear() : StoredProcedures.Clear() : Functions.Clear() : Triggers.Clear()
 
             Try
                 If DB Is Nothing Then Throw New Exception("No database has been specified")
 
-                Trace.WriteLine("Loading schema for " & DB.DBConn.ConnectionString, "info")
+                Trace.WriteLine("Loading schema for " & System.Text.RegularExpressions.Regex.Replace(DB.DBConn.ConnectionString, "(password|pwd)=[^;]*", "$1=*****", System.Text.RegularExpressions.RegexOptions.IgnoreCase), "info")
 
                 Try
                     LoadPrimaryKeys(DB)
@@ -625,8 +626,8 @@ Namespace DBInspector
                 End If
 
                 Dim OwnerName, TableName As String
-                ' Only Tables is reset here; PrimaryKeys, Indexes, Views and the other lists keep
-                ' entries from earlier loads.
+                ' Tables is reset here; PrimaryKeys, Indexes, Views and the other lists were
+                ' cleared when the load began.
                 Tables = New ArrayList(DT.Rows.Count())
                 Dim DR As DataRow
                 For Each DR In DT.Rows

@@ -147,7 +147,8 @@ Public Class Engine
         Dim Path As String
         Try
             Path = System.IO.Path.GetDirectoryName(FileName)
-            If System.IO.Directory.Exists(Path) = False Then
+            ' A bare file name has no folder to create; it is written to the current folder.
+            If Path <> "" AndAlso System.IO.Directory.Exists(Path) = False Then
                 System.IO.Directory.CreateDirectory(Path)
             End If
         Catch ex As Exception
@@ -449,6 +450,7 @@ Public Class Engine
     Private Sub CreateSqlCmdsForMappedTables(ByVal MappedTables As ArrayList, ByVal SourceDB As BaseInspector, ByVal DestinationDB As BaseInspector)
         Dim DestinationSqlCmd As SqlCommand
         For Each MappedTableDetails As Profile.MappedTable In MappedTables
+            DestinationSqlCmd = Nothing
             Try
                 Dim SourceSqlCmd As SqlCommand = GetRowsForMappedTable(MappedTableDetails, SourceDB.GetConnection(), DestinationDB.GetConnection())
                 Try
@@ -530,6 +532,10 @@ Public Class Engine
                 If ColumnType = ColumnTypes.none Then Throw New Exception("The mapped data could not be added because no column type could be found for column '" & ColNm & "'")
 
                 ColsList.Append(DestinationDB.FormatColumnName(ColNm))
+                If R.IsNull(I) Then
+                    ValsList.Append("NULL")
+                    Continue For
+                End If
                 CurVal = CType(R.Item(I), String)
                 ValsList.Append(DestinationDB.FormatFieldValue(CurVal, ColumnType))
             Next

@@ -239,7 +239,7 @@ Namespace DBInspector
 							' still has a character to match the trailing class. For example,
 							' content "SELECT * FROM [Orders]" matches the view Orders through "["
 							' and "]".
-							ViewMatches = Regex.Matches(MyView.Content & " ", "[ \[\.]+" & DestView.Name & "[ \]\W]+", RegexOptions.IgnoreCase Or RegexOptions.Multiline)
+							ViewMatches = Regex.Matches(MyView.Content & " ", "[ \[\.]+" & Regex.Escape(DestView.Name) & "[ \]\W]+", RegexOptions.IgnoreCase Or RegexOptions.Multiline)
 							If ViewMatches.Count > 0 Then SqlBuffer.Append(DestView.Name)
 						End If
 					Next

@@ -66,6 +66,8 @@ Namespace DBInspector
 
             Dim DBObjectDescription As String
             Dim NewSql As String
+            ' "proc" is taken as the short form of "procedure".
+            Dim TypePattern As String = CreateAlterSqlType.ToString.Replace("procedure", "proc(edure)?\b")
 
             For Each SourceEntity In SourceGroup
 
@@ -109,11 +111,11 @@ Namespace DBInspector
                     If ObjectNeedsToBeUpdated Then
 
                         ' for scripts that support the ALTER, issue an alter statement, rather than create
-                        If System.Text.RegularExpressions.Regex.IsMatch(SourceEntity.Content, "[.]*create[\s]+" & CreateAlterSqlType.ToString & "[.]*", RegexOptions.IgnoreCase) Then
+                        If System.Text.RegularExpressions.Regex.IsMatch(SourceEntity.Content, "[.]*create[\s]+" & TypePattern & "[.]*", RegexOptions.IgnoreCase) Then
                             ' Every "create <type>" occurrence is replaced, not only the first.
                             ' For example, "CREATE   PROCEDURE dbo.p" becomes "ALTER PROCEDURE
                             ' dbo.p".
-                            NewSql = System.Text.RegularExpressions.Regex.Replace(CType(SourceEntity, BaseTextBasedObject).Content, "create[\s]+" & CreateAlterSqlType.ToString, "ALTER " & CreateAlterSqlType.ToString.ToUpper, RegexOptions.IgnoreCase)
+                            NewSql = System.Text.RegularExpressions.Regex.Replace(CType(SourceEntity, BaseTextBasedObject).Content, "create[\s]+" & TypePattern, "ALTER " & CreateAlterSqlType.ToString.ToUpper, RegexOptions.IgnoreCase)
                         Else ' otherwise recreate the sql for the said object
                             NewSql = SourceEntity.Content
                         End If
@@ -127,13 +129,13 @@ Namespace DBInspector
                 ' appear anywhere, ignoring case. Text holding "alter" is queued as an update even
                 ' when the object is new. An empty NewSql, meaning found and unchanged, queues
                 ' nothing. Other non-empty text is only traced.
-                If System.Text.RegularExpressions.Regex.IsMatch(NewSql, "[.]*alter[\s]+" & CreateAlterSqlType.ToString & "[.]*", RegexOptions.IgnoreCase) Then
+                If System.Text.RegularExpressions.Regex.IsMatch(NewSql, "[.]*alter[\s]+" & TypePattern & "[.]*", RegexOptions.IgnoreCase) Then
                     Dim SqlCmd As New SqlCommand(UpdateEnum, SourceEntity.Name, "Update " & ObjectDescription & " " & SourceEntity.Name, NewSql)
                     ' Only updates carry the destination's current text. New objects have none.
                     SqlCmd.DescriptionOfCurrentObject.Append(DBObjectDescription)
                     DatabaseToCopyInto.PendingSql.Add(SqlCmd)
 
-                ElseIf System.Text.RegularExpressions.Regex.IsMatch(NewSql, "[.]*create[\s]+" & CreateAlterSqlType.ToString & "[.]*", RegexOptions.IgnoreCase) Then
+                ElseIf System.Text.RegularExpressions.Regex.IsMatch(NewSql, "[.]*create[\s]+" & TypePattern & "[.]*", RegexOptions.IgnoreCase) Then
                     Dim SqlCmd As New SqlCommand(CreateEnum, SourceEntity.Name, "Create " & ObjectDescription & " " & SourceEntity.Name, NewSql)
                     DatabaseToCopyInto.PendingSql.Add(SqlCmd)
                 ElseIf NewSql <> "" Then
@@ -209,10 +211,10 @@ Namespace DBInspector
                 Dim AddConstraintSQL As String
                 ' The order matters: drop the old default, alter the column, then add the new
                 ' default. SQL Server refuses ALTER COLUMN while a default constraint is bound to
-                ' the column. The constraint is addressed by the column name, the same name the
-                ' ADD CONSTRAINT below gives it.
+                ' the column. The destination's constraint is dropped by its own name, and the new
+                ' one takes the source constraint's name, which is unique in its schema.
                 If DestCol.HasDefault Then
-                    DropConstraintSQL = "ALTER TABLE " & T.Name(True, True) & " DROP CONSTRAINT " & DestCol.Name(True)
+                    DropConstraintSQL = "ALTER TABLE " & T.Name(True, True) & " DROP CONSTRAINT " & DestCol.DefaultConstraintName(True)
                     SqlCmd.SQL.Add(DropConstraintSQL)
                 End If
 
@@ -220,7 +222,7 @@ Namespace DBInspector
                 SqlCmd.SQL.Add("ALTER TABLE " & T.Name(True, True) & " ALTER COLUMN " & ColumnDescription & ";")
 
                 If SourceCol.HasDefault Then
-                    AddConstraintSQL = "ALTER TABLE " & T.Name(True, True) & " ADD CONSTRAINT " & SourceCol.Name(True) & " DEFAULT " & SourceCol.DefaultValue & " FOR " & SourceCol.Name(True)
+                    AddConstraintSQL = "ALTER TABLE " & T.Name(True, True) & " ADD CONSTRAINT " & SourceCol.DefaultConstraintName(True) & " DEFAULT " & SourceCol.DefaultValue & " FOR " & SourceCol.Name(True)
                     SqlCmd.SQL.Add(AddConstraintSQL)
                 End If
 
@@ -264,7 +266,7 @@ Namespace DBInspector
             If ColumnDescription = "" Then Return ""
 
             Try
-                DBColumnTypeDescription = C.Name & " " & ColumnDescription.ToUpper & ParanthesisDetails & " "
+                DBColumnTypeDescription = C.Name(True) & " " & ColumnDescription.ToUpper & ParanthesisDetails & " "
             Catch ex As Exception
                 Trace.WriteLine(ex.Message, "error")
                 GetDBColumnDescription = ""
@@ -413,7 +415,7 @@ Namespace DBInspector
                         If DestView IsNot SourceView Then
                             ' This uses the same name pattern as the MySQL variant. A view named
                             ' Orders is found in " Orders ", "[Orders]" or "dbo.Orders ".
-                            Dim m As MatchCollection = System.Text.RegularExpressions.Regex.Matches(SourceView.Content & " ", "[ \[\.]+" & DestView.Name & "[ \]\W]+", RegexOptions.Multiline Or RegexOptions.IgnoreCase)
+                            Dim m As MatchCollection = System.Text.RegularExpressions.Regex.Matches(SourceView.Content & " ", "[ \[\.]+" & Regex.Escape(DestView.Name) & "[ \]\W]+", RegexOptions.Multiline Or RegexOptions.IgnoreCase)
                             If m.Count > 0 Then AppendedLines.Append(DestView.Name)
                         End If
                     Next

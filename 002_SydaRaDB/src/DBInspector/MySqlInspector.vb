@@ -111,7 +111,7 @@ Namespace DBInspector
                             ' For a view named Orders the pattern is "[ \[\.]+Orders[ \]\W]+". It
                             ' matches " Orders ", "[Orders]" and "x.Orders,". The space added to
                             ' the content lets a name at the very end of the text still match.
-                            Dim m As MatchCollection = System.Text.RegularExpressions.Regex.Matches(SourceView.Content & " ", "[ \[\.]+" & DestView.Name & "[ \]\W]+", RegexOptions.Multiline Or RegexOptions.IgnoreCase)
+                            Dim m As MatchCollection = System.Text.RegularExpressions.Regex.Matches(SourceView.Content & " ", "[ \[\.]+" & Regex.Escape(DestView.Name) & "[ \]\W]+", RegexOptions.Multiline Or RegexOptions.IgnoreCase)
                             If m.Count > 0 Then AppendedLines.Append(DestView.Name)
                         End If
                     Next

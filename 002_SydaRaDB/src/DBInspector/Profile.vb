@@ -66,8 +66,11 @@ Namespace DBInspector
 #Region "Static Methods"
     Shared Function LoadFromCommandLine(ByVal Cmd As String(), ByVal SourceRequired As Boolean, ByVal DestinationRequired As Boolean) As Profile
         Dim strCmd As New Global.SydaRa.Text.StringBuilder(" ", 100, True)
+        ' The value after a password flag is traced as asterisks.
+        Dim bHide As Boolean = False
         For Each Item As String In Cmd
-            strCmd.Append(Item)
+            strCmd.Append(If(bHide, "*****", Item))
+            bHide = Item.ToLower.EndsWith("password")
         Next
         Trace.WriteLine("Processing command line: " & strCmd.ToString, "info")
 

@@ -47,10 +47,10 @@ Namespace DBInspector.DBEntities
     Public Overloads Property DefaultConstraintName(Optional ByVal IncludeSquareBrackets As Boolean = False) As String
         Get
             Dim RetVal As String = _DefaultConstraintName
-            If Not RetVal.StartsWith("[") Then
+            If IncludeSquareBrackets AndAlso Not RetVal.StartsWith("[") Then
                 RetVal = "[" & RetVal
             End If
-            If Not RetVal.EndsWith("]") Then
+            If IncludeSquareBrackets AndAlso Not RetVal.EndsWith("]") Then
                 RetVal = RetVal & "]"
             End If
             Return RetVal
