@@ -174,16 +174,17 @@ Partial Public Class ConsoleForm
     Private Sub BtnStart_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtnStart.Click
 
 
-        Try
-            If IsRunning Then
-                Dim Ans As MsgBoxResult = MsgBox("The Database Inspector is already running.  Would you like to stop the current activity and restart?", MsgBoxStyle.OkCancel, "Stop current activity")
-                If Ans = MsgBoxResult.Ok Then
-                    Me.BtnStop_Click(Nothing, Nothing)
-                    Trace.WriteLine("Restarting...")
-                Else
-                    Exit Sub
-                End If
+        ' Cancel leaves before the Try, so the running comparison keeps its flags and pane.
+        If IsRunning Then
+            Dim Ans As MsgBoxResult = MsgBox("The Database Inspector is already running.  Would you like to stop the current activity and restart?", MsgBoxStyle.OkCancel, "Stop current activity")
+            If Ans = MsgBoxResult.Ok Then
+                Me.BtnStop_Click(Nothing, Nothing)
+                Trace.WriteLine("Restarting...")
+            Else
+                Exit Sub
             End If
+        End If
+        Try
             ' An invalid profile exits before connecting. The Finally still reopens the result
             ' pane and resets the flags.
             Dim Valid As Boolean = SaveCurrentProfile()
@@ -253,7 +254,7 @@ Partial Public Class ConsoleForm
             End If
         End If
         Try
-            SaveCurrentProfile()
+            If SaveCurrentProfile() = False Then Exit Sub
             Engine.Connect(False, True)
             ' IsRunning is set only around the load and cleared in the Finally even when the load
             ' fails.
@@ -304,7 +305,7 @@ Partial Public Class ConsoleForm
             End If
         End If
         Try
-            SaveCurrentProfile()
+            If SaveCurrentProfile() = False Then Exit Sub
             Engine.Connect(True, False)
             Me.IsRunning = True
             Me.LoadSource(True, True)

@@ -524,6 +524,8 @@ Partial Public Class ConsoleForm
 
           ' Validation messages are collected in SB and shown together in one box.
           If SB.Length > 0 Then
+              ' The profile keeps its old name, so a later rename still finds the old file.
+              CurrentProfile.Name = PreviousName
               MsgBox(SB.ToString, MsgBoxStyle.OKOnly, "Save Profile")
           Else
               ' Mappings are stored on the profile before it is serialised so they are written
@@ -531,6 +533,10 @@ Partial Public Class ConsoleForm
               Me.ViewMappingsControl1.Save(CurrentProfile)
 
               If PreviousName <> CurrentProfile.Name Then
+                  ' Written before the old file goes, so a failed write leaves the profile on
+                  ' disk; written again below, as on a case-insensitive disk a case-only rename
+                  ' deletes the same file.
+                  SydaRa.Objects.Serialization.SaveObjectToDisk(CurrentProfile, Path.Combine([Global].PathToProfiles.FullName, CurrentProfile.Name & ".bbs"), "data")
                   'Delete the file saved under the previous name
                   Dim FileInfo As New FileInfo(Path.Combine([Global].PathToProfiles.FullName, PreviousName & ".bbs"))
                   If FileInfo.Exists Then FileInfo.Delete()

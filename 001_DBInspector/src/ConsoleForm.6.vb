@@ -472,8 +472,9 @@ Partial Public Class ConsoleForm
                     Highlight.ShowHighlight(Me, ToolBar1, Highlight.HighlightAlign.North, "You may call your command lines via the SQL toolbar", False)
                 End If
             End If
+            Frm.Dispose()
         Catch ex As Exception
-
+            MsgBox("Your command lines could not be updated: " & ex.Message, MsgBoxStyle.OKOnly, "Database Inspector")
         End Try
     End Sub
     Private Sub SaveCommandLinesToDisk()
@@ -495,6 +496,7 @@ Partial Public Class ConsoleForm
             Next
         Catch ex As Exception
             Cursor.Current = Cursors.Default
+            MsgBox("Your command lines could not be saved: " & ex.Message, MsgBoxStyle.OKOnly, "Database Inspector")
         End Try
     End Sub
 

@@ -108,8 +108,8 @@ Public Class EditRuleForm
                 DrpRuleType.SelectedItem = objRule
                 ' Setting SelectedItem raises DrpRuleType_SelectedIndexChanged, which fills
                 ' PnlRuleSettings, so Controls(0) is the settings control for this rule type when
-                ' LoadRule reads it.
-                CType(Me.PnlRuleSettings.Controls(0), DBInspector.Rules.SettingsControlBase).LoadRule(Me.CurrentRule)
+                ' LoadRule reads it. A rule type without settings leaves the panel empty.
+                If Me.PnlRuleSettings.Controls.Count > 0 Then CType(Me.PnlRuleSettings.Controls(0), DBInspector.Rules.SettingsControlBase).LoadRule(Me.CurrentRule)
                 Exit For
             End If
         Next

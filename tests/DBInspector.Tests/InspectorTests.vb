@@ -142,6 +142,33 @@ Public Class InspectorTests
         Assert.Equal(New Object() {"ALTER TABLE [dbo].[Orders] ALTER COLUMN [Qty] SMALLINT NOT NULL ;"}, NoDefaults.SQL.ToArray())
     End Sub
 
+    <Fact>
+    Public Sub AccessFormInspectorGivesEachTypeAndDropsAKeyTheSourceLacks()
+        Dim Source As New DBInspector.Inspector(DBInspector.DBEntities.DBProviders.MSAccess)
+        Dim Target As New DBInspector.Inspector(DBInspector.DBEntities.DBProviders.MSAccess)
+        Dim Amounts As New DBInspector.DBEntities.Table("Amounts")
+        Dim Types() As Type = {GetType(Decimal), GetType(Double), GetType(Long), GetType(Single), GetType(Byte), GetType(Guid), GetType(Byte())}
+        For I As Integer = 0 To Types.Length - 1
+            Amounts.Columns.Add(New DBInspector.DBEntities.Column("C" & I, Types(I), False, -1, False))
+        Next
+        Source.Tables.Add(Amounts)
+        For Each Side As DBInspector.Inspector In {Source, Target}
+            Dim Log As New DBInspector.DBEntities.Table("Log")
+            Log.Columns.Add(New DBInspector.DBEntities.Column("Id", GetType(Integer), Side Is Target, 4, False))
+            Side.Tables.Add(Log)
+        Next
+        Target.PrimaryKeys.Add(New DBInspector.DBEntities.Index("Log", "PK_Log", True))
+
+        Source.Compare(Target)
+
+        Dim Sql As New Dictionary(Of String, String())
+        For Each Cmd As DBInspector.DBEntities.SqlCommand In Target.PendingSql
+            Sql(Cmd.Description) = Cmd.SQL.Cast(Of String).ToArray()
+        Next
+        Assert.Equal({"CREATE TABLE [Amounts](" & vbCrLf & "[C0] CURRENCY," & vbCrLf & "[C1] DOUBLE," & vbCrLf & "[C2] BIGINT," & vbCrLf & "[C3] REAL," & vbCrLf & "[C4] BYTE," & vbCrLf & "[C5] UNIQUEIDENTIFIER," & vbCrLf & "[C6] LONGBINARY" & vbCrLf & ");"}, Sql("Create table Amounts"))
+        Assert.Equal({"ALTER TABLE [Log] DROP CONSTRAINT PK_Log;"}, Sql("Update Log primary key to  (previously [Id])"))
+    End Sub
+
     ''' <summary>A Sql Server whose Notes table's schema and system rows are held in memory.</summary>
     Private Class NotesServer
         Inherits MSSqlServer

@@ -94,6 +94,11 @@ Public Class ProgramTests
         Assert.False(File.Exists(ProfileFile("Alpha")))
         Assert.Equal("Gamma", F.TxtProfileName.Text)
         Assert.Equal(1, DBInspector.Global.Profiles.Count)
+
+        ' A rename whose file can't be written keeps the profile's file.
+        F.TxtProfileName.Text = "Gamma/Delta"
+        Assert.Equal(New String() {"DBInspector"}, Dialogs(Sub() F.MMSaveProfile.PerformClick()).ToArray())
+        Assert.True(File.Exists(ProfileFile("Gamma")))
     End Sub
 
     <Fact>
@@ -152,6 +157,9 @@ Public Class ProgramTests
         Assert.Contains("Checking views...", F.TxtTrace.Text)
 
         SetProperty(F, "IsRunning", True)
+        ' Start again during a run, answered Cancel, leaves the run going.
+        Assert.Equal(New String() {"Stop current activity"}, Dialogs(Sub() F.BtnStart.PerformClick(), Function(Dlg) ClickButton(Dlg, "Cancel")).ToArray)
+        Assert.True(DirectCast(GetProperty(F, "IsRunning"), Boolean))
         Invoke(F, "Console_KeyDown", F, New KeyEventArgs(Keys.Escape))
         Assert.False(DirectCast(GetProperty(F, "IsRunning"), Boolean))
         Assert.True(DBInspector.Global.Engine.Inspector1.WasAborted())
@@ -398,6 +406,10 @@ Public Class ProgramTests
         Assert.Equal(3, Seen.Count)
         Assert.False(File.Exists(Path.Combine(Home.FullName, "commands", "Tool1.bbs")))
         Assert.Equal(4, F.BtnCommandLine.DropDownMenu.MenuItems.Count)
+
+        ' A name that can't be a file name is reported, not dropped.
+        DBInspector.Global.CommandLines.Add(New CommandLine With {.FriendlyName = "Diff/Merge", .FilePath = "/bin/true"})
+        Assert.Equal(New String() {"Database Inspector"}, Dialogs(Sub() Invoke(F, "SaveCommandLinesToDisk")).ToArray)
     End Sub
 
     <Fact>

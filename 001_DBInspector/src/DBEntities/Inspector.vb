@@ -108,11 +108,11 @@ Public Class Inspector
     End Sub
 
     ''' <summary>
-    ''' Returns Nothing when no table has the same name.
+    ''' Returns Nothing when no table has the same name, ignoring case.
     ''' </summary>
     Public Function TableExists(ByVal T As DBInspector.DBEntities.Table) As DBInspector.DBEntities.Table
         For Each Tab As DBInspector.DBEntities.Table In Tables
-            If Tab.Name = T.Name Then Return Tab
+            If Tab.Name.ToLower = T.Name.ToLower Then Return Tab
         Next
     End Function
 
@@ -139,7 +139,7 @@ Public Class Inspector
     ''' run in list order.
     ''' </summary>
     Public Sub Compare(ByVal DatabaseToCopyInto As Inspector)
-        PendingSql.Clear()
+        DatabaseToCopyInto.PendingSql.Clear()
         For Each Tab As DBEntities.Table In Me.Tables
             Dim Tab2 As DBEntities.Table = DatabaseToCopyInto.TableExists(Tab)
             Dim CreateSQL As String
@@ -202,8 +202,8 @@ Public Class Inspector
                     SqlC = New DBEntities.SqlCommand(DBEntities.SqlCommand.SqlCommandTypes.CreatePrimaryKey, "Create " & Tab.Name() & " primary key to " & PrimarySignature.ToString & " (previously " & PrimarySignature2.ToString & ")", "")
                 End If
                 ' The new constraint is always named PrimaryKey, whatever name the target used
-                ' before.
-                SqlC.SQL.Add("ALTER TABLE " & Tab.Name(True) & " ADD CONSTRAINT PrimaryKey PRIMARY KEY(" & PrimarySignature.ToString & ");")
+                ' before. A source table without a key only has the old one dropped.
+                If PrimarySignature.Length > 0 Then SqlC.SQL.Add("ALTER TABLE " & Tab.Name(True) & " ADD CONSTRAINT PrimaryKey PRIMARY KEY(" & PrimarySignature.ToString & ");")
                 DatabaseToCopyInto.PendingSql.Add(SqlC)
             End If
         Next
@@ -248,17 +248,32 @@ Public Class Inspector
                 exp = "DATETIME"
             Case GetType(Boolean).ToString
                 exp = "BIT"
-            Case GetType(Integer).ToString, GetType(Short).ToString, GetType(Integer).ToString, GetType(Long).ToString, GetType(Long).ToString, GetType(Decimal).ToString, GetType(Double).ToString
+            Case GetType(Integer).ToString, GetType(Short).ToString
                 If C.AutoIncrement Then
                     exp = "INT IDENTITY"
                 Else
                     exp = "INT"
                 End If
+            Case GetType(Long).ToString
+                exp = "BIGINT"
+            Case GetType(Decimal).ToString
+                exp = "CURRENCY"
+            Case GetType(Double).ToString
+                exp = "DOUBLE"
+            Case GetType(Single).ToString
+                exp = "REAL"
+            Case GetType(Byte).ToString
+                exp = "BYTE"
+            Case GetType(Guid).ToString
+                exp = "UNIQUEIDENTIFIER"
+            Case GetType(Byte()).ToString
+                exp = "LONGBINARY"
         End Select
         Return C.Name(True) & " " & exp
     End Function
 
     Public Sub LoadIndexes(ByVal DB As SydaRa.DB.BaseDatabase)
+        PrimaryKeys.Clear()
         Dim DT As DataTable = DB.db_GetPrimaryKeys("table_name", "index_name", "primary_key")
 
         For Each Row As DataRow In DT.Rows
