@@ -1,5 +1,4 @@
 Imports SydaRa
-Imports SydaRa.Core
 
 Partial Public Class ConsoleForm
     Inherits System.Windows.Forms.Form

@@ -5,7 +5,6 @@ Imports System.Xml
 Imports System.Reflection
 Imports System.Text
 Imports System.Text.RegularExpressions
-Imports SydaRa.DB.StoredProcedures
 Imports SydaRa.Forms
 Imports SydaRa.IO
 Imports SydaRa.DB
@@ -17,9 +16,6 @@ Imports SydaRa.DB.DBInspector.Rules
 
 Imports LicenseManager
 Imports DBInspectorLicense
-Imports MagicLibrary
-
-Imports SHDocVw
 
 #End Region
 

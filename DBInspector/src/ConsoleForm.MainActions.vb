@@ -59,7 +59,6 @@ Partial Public Class ConsoleForm
                 System.Threading.Thread.Sleep(5)
             End While
         Catch ex As Exception
-            Dim Axz As String = ex.ToString
             'Do nothing
         Finally
             ' Runs even after an exception or the step cap, so the final position, anchor and
@@ -277,12 +276,12 @@ Partial Public Class ConsoleForm
             Cursor.Current = Cursors.WaitCursor
             Me.TxtPreview.Clear()
             Highlight.ShowHighlight(Me, Me.Destination.PBSearch, Highlight.HighlightAlign.Left, "Interrogating destination database", False)
-            Dim Retsult As Boolean = Engine.LoadDestination
-            If Retsult Then
+            Dim Result As Boolean = Engine.LoadDestination
+            If Result Then
                 LoadInspectorToListBox(Me.LstDestination, Engine.Inspector2Structure, False, True, Nothing, "")
                 Me.TabResults.SelectedIndex = 2
             End If
-            Return Retsult
+            Return Result
         Catch ex As Exception
             Trace.WriteLine("Your destination database could not be loaded: " & ex.Message, "error")
             MsgBox("Your destination database could not be loaded: " & ex.Message, MsgBoxStyle.OkOnly, "Database Inspector")
@@ -326,12 +325,12 @@ Partial Public Class ConsoleForm
             Cursor.Current = Cursors.WaitCursor
             Me.TxtPreview.Clear()
             Highlight.ShowHighlight(Me, Me.Source.PBSearch, Highlight.HighlightAlign.Below, "Interrogating source database", False)
-            Dim Retsult As Boolean = Engine.LoadSource
-            If Retsult Then
+            Dim Result As Boolean = Engine.LoadSource
+            If Result Then
                 LoadInspectorToListBox(Me.LstSource, Engine.Inspector1Structure, False, True, Nothing, "")
                 Me.TabResults.SelectedIndex = 1
             End If
-            Return Retsult
+            Return Result
         Catch ex As Exception
             Trace.WriteLine("Your source database could not be loaded: " & ex.Message, "error")
             MsgBox("Your source database could not be loaded: " & ex.Message, MsgBoxStyle.OkOnly, "Database Inspector")
@@ -350,7 +349,6 @@ Partial Public Class ConsoleForm
     Private Sub OnDBLst_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LstSource.SelectedIndexChanged, LstDestination.SelectedIndexChanged
         Dim Ctrl As ListView = sender
         If Ctrl.SelectedItems.Count <> 1 Then Exit Sub
-        Dim X As Object = Ctrl.SelectedItems(0).Tag
 
     End Sub
 

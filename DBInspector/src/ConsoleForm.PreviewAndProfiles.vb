@@ -1,4 +1,3 @@
-Imports SydaRa.Utilities
 Imports SydaRa.IO
 Imports SydaRa.IO.Trace
 Imports SydaRa.DB.DBInspector
@@ -401,17 +400,17 @@ Partial Public Class ConsoleForm
     If Me.Source Is Nothing Then
       Return False
     Else
-      Dim GU As SydaRa.DB.BaseDatabase
+      Dim SourceDatabase As SydaRa.DB.BaseDatabase
 
       Try
-          ' A Return inside the Try still runs the Finally block. GU is declared outside the Try
-          ' so the Finally can reach it, and it is still Nothing on these early exits.
+          ' A Return inside the Try still runs the Finally block. SourceDatabase is declared outside
+          ' the Try so the Finally can reach it, and it is still Nothing on these early exits.
           If ([Global].Engine Is Nothing) OrElse ([Global].Engine.Inspector1 Is Nothing) Then Return False
-          GU = [Global].Engine.Inspector1.GetConnection
-          If GU Is Nothing Then Return False
-          GU.OpenConnection()
+          SourceDatabase = [Global].Engine.Inspector1.GetConnection
+          If SourceDatabase Is Nothing Then Return False
+          SourceDatabase.OpenConnection()
 
-          Me.ViewMappingsControl1.BindTables(GU, CurrentProfile)
+          Me.ViewMappingsControl1.BindTables(SourceDatabase, CurrentProfile)
           Me.ViewMappingsControl1.Visible = True
           Return True
 
@@ -419,7 +418,7 @@ Partial Public Class ConsoleForm
           MsgBox("The mapping tables could not be bound: " & ex.Message, MsgBoxStyle.OKOnly, "Database Inspector")
       Finally
           ' The connection is closed even when binding throws.
-          If GU IsNot Nothing Then GU.CloseConnection()
+          If SourceDatabase IsNot Nothing Then SourceDatabase.CloseConnection()
       End Try
     End If
   End Function

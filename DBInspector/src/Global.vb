@@ -1,7 +1,6 @@
 Imports SydaRa.DB.DBInspector
 Imports SydaRa
 Imports SydaRa.Forms
-Imports MagicLibrary
 
 Imports System.Reflection
 Imports System.IO

@@ -174,7 +174,7 @@ Public Class ODBCDatabase
             sql = "select * from " & tablename2
         Else
             ' The first listed column is used for ORDER BY. For example, "id, name" orders by id.
-            Dim colOK As String = CStr(Columns.Split(","c)(0)).Trim
+            Dim colOK As String = Columns.Split(","c)(0).Trim
             sql = "select top 1 " & Columns.ToString & " from " & tablename2 & " order by " & colOK
         End If
 
@@ -188,8 +188,8 @@ Public Class ODBCDatabase
             DR = DirectCast(Me.GetDR(sql), Data.Odbc.OdbcDataReader)
 
             For Ordinal = 0 To DR.FieldCount - 1
-                datatype = CStr(DR.GetDataTypeName(Ordinal))
-                columnname = CStr(DR.GetName(Ordinal))
+                datatype = DR.GetDataTypeName(Ordinal)
+                columnname = DR.GetName(Ordinal)
                 datatypeHash(columnname) = datatype
             Next
         Finally

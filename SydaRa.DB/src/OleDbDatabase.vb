@@ -89,7 +89,7 @@ Public MustInherit Class OleDbDatabase
             DR = DirectCast(Me.GetDR("select top 1 * from " & tablename2), Data.OleDb.OleDbDataReader)
             Dim i As Integer
             For i = 0 To DR.FieldCount - 1
-                datatypeHash(CStr(DR.GetName(i))) = CStr(DR.GetDataTypeName(i))
+                datatypeHash(DR.GetName(i)) = DR.GetDataTypeName(i)
             Next
         Finally
             If DR IsNot Nothing AndAlso DR.IsClosed = False Then

@@ -238,7 +238,7 @@ Namespace DBInspector
         Public Overrides Function GetDBColumnDescription(ByVal C As Column) As String
 
             Dim ColumnDescription As String = ""
-            Dim ParanthesisDetails As String = ""
+            Dim ParenthesisDetails As String = ""
 
             Dim DBColumnTypeDescription As String
 
@@ -250,15 +250,15 @@ Namespace DBInspector
                 Case ColumnTypes.varchar.ToString, ColumnTypes.nvarchar.ToString, ColumnTypes.nchar.ToString, _
                 ColumnTypes.binary.ToString, ColumnTypes.varbinary.ToString, ColumnTypes.char.ToString
                     ' For example, varchar with MaxLength 50 gives "VARCHAR(50)".
-                    ParanthesisDetails = "(" & C.MaxLength & ")"
+                    ParenthesisDetails = "(" & C.MaxLength & ")"
                 Case ColumnTypes.Decimal.ToString
                     ' A precision of zero or less leaves DECIMAL bare. A scale of zero is still
                     ' written: precision 10 with scale 2 gives "(10,2)", and with scale 0 gives
                     ' "(10,0)".
                     If C.Precision > 0 Then
-                        ParanthesisDetails = "(" & C.Precision
-                        If C.Scale >= 0 Then ParanthesisDetails &= "," & C.Scale
-                        ParanthesisDetails &= ")"
+                        ParenthesisDetails = "(" & C.Precision
+                        If C.Scale >= 0 Then ParenthesisDetails &= "," & C.Scale
+                        ParenthesisDetails &= ")"
                     End If
             End Select
 
@@ -266,7 +266,7 @@ Namespace DBInspector
             If ColumnDescription = "" Then Return ""
 
             Try
-                DBColumnTypeDescription = C.Name(True) & " " & ColumnDescription.ToUpper & ParanthesisDetails & " "
+                DBColumnTypeDescription = C.Name(True) & " " & ColumnDescription.ToUpper & ParenthesisDetails & " "
             Catch ex As Exception
                 Trace.WriteLine(ex.Message, "error")
                 GetDBColumnDescription = ""

@@ -173,7 +173,7 @@ Namespace DBInspector
         Overrides Function GetDBColumnDescription(ByVal C As Column) As String
 
             Dim ColumnDescription As String = ""
-            Dim ParanthesisDetails As String = ""
+            Dim ParenthesisDetails As String = ""
 
             Dim DBColumnTypeDescription As String
             Dim MSAccessColumnType As MSAccessColumnTypes
@@ -197,7 +197,7 @@ Namespace DBInspector
                 Case MSAccessColumnTypes.DBTYPE_WVARCHAR
                     ColumnDescription = "TEXT"
                     ' Only this type carries a length. For example, MaxLength 50 gives "TEXT(50)".
-                    ParanthesisDetails = "(" & CType(C.MaxLength, String) & ")"
+                    ParenthesisDetails = "(" & CType(C.MaxLength, String) & ")"
 
                 Case MSAccessColumnTypes.DBTYPE_DATE
                     ColumnDescription = "DATETIME"
@@ -235,7 +235,7 @@ Namespace DBInspector
             End Select
 
             Try
-                DBColumnTypeDescription = C.Name & " " & ColumnDescription.ToUpper & ParanthesisDetails & " "
+                DBColumnTypeDescription = C.Name & " " & ColumnDescription.ToUpper & ParenthesisDetails & " "
             Catch ex As Exception
                 Trace.WriteLine(ex.Message, "error")
                 GetDBColumnDescription = ""

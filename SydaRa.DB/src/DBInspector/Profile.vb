@@ -144,11 +144,11 @@ Namespace DBInspector
         If KeyName.StartsWith("-") = False Then KeyName = "-" & KeyName
         KeyName = KeyName.ToLower
         For i As Integer = 0 To Cmd.Length - 1
-            Dim strCmd As String = CType(Cmd(i), String).ToLower
+            Dim strCmd As String = Cmd(i).ToLower
             If strCmd = KeyName AndAlso i + 1 < Cmd.Length Then
                 Dim strValue As String = Cmd(i + 1)
                 If strValue.StartsWith("""") And strValue.EndsWith("""") Then _
-                                    strValue = strValue.TrimStart(CType(Microsoft.VisualBasic.Chr(34), Char)).TrimEnd(CType(Microsoft.VisualBasic.Chr(34), Char))
+                                    strValue = strValue.TrimStart(Microsoft.VisualBasic.Chr(34)).TrimEnd(Microsoft.VisualBasic.Chr(34))
                 Return strValue
             End If
         Next

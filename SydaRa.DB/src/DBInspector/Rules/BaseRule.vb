@@ -69,12 +69,12 @@ Namespace DBInspector.Rules
         Public Shared Function LoadRulesFromAssembly() As ArrayList
             Dim rules As New ArrayList
 
-            Dim thisa As System.Reflection.Assembly = System.Reflection.Assembly.GetAssembly(GetType(BaseRule))
+            Dim thisAssembly As System.Reflection.Assembly = System.Reflection.Assembly.GetAssembly(GetType(BaseRule))
             Dim t As Type
-            For Each t In thisa.GetTypes
+            For Each t In thisAssembly.GetTypes
                 If t.IsSubclassOf(GetType(BaseRule)) AndAlso Not t.IsAbstract Then
                     Dim typeName As String = t.FullName
-                    Dim r As BaseRule = CType(thisa.CreateInstance(typeName), BaseRule)
+                    Dim r As BaseRule = CType(thisAssembly.CreateInstance(typeName), BaseRule)
                     rules.Add(r)
                 End If
             Next
