@@ -38,23 +38,23 @@ Public Class EditRuleForm
     Private Sub BindNameTypes()
         DrpNameType.Items.Clear()
         Dim LsiNameTypes As ListViewItem = New ListViewItem("matches")
-        LsiNameTypes.Tag = NameMatchTypes.Matches
+        LsiNameTypes.Tag = NameMatchTypes.matches
         DrpNameType.Items.Add(LsiNameTypes)
 
         LsiNameTypes = New ListViewItem("starts with")
-        LsiNameTypes.Tag = NameMatchTypes.StartsWith
+        LsiNameTypes.Tag = NameMatchTypes.startswith
         DrpNameType.Items.Add(LsiNameTypes)
 
         LsiNameTypes = New ListViewItem("ends with")
-        LsiNameTypes.Tag = NameMatchTypes.EndsWith
+        LsiNameTypes.Tag = NameMatchTypes.endswith
         DrpNameType.Items.Add(LsiNameTypes)
 
         LsiNameTypes = New ListViewItem("does not match")
-        LsiNameTypes.Tag = NameMatchTypes.DoesNotMatch
+        LsiNameTypes.Tag = NameMatchTypes.doesnotmatch
         DrpNameType.Items.Add(LsiNameTypes)
 
         LsiNameTypes = New ListViewItem("matches (regex)")
-        LsiNameTypes.Tag = NameMatchTypes.Regex
+        LsiNameTypes.Tag = NameMatchTypes.regex
         DrpNameType.Items.Add(LsiNameTypes)
 
         ' Each entry is a ListViewItem, so the combo shows its Text.
@@ -146,18 +146,18 @@ Public Class EditRuleForm
             errMsg.Append("Please specify a filter type for the object name")
         Else
 
-            If CType(CType(DrpNameType.SelectedItem, ListViewItem).Tag, NameMatchTypes) = NameMatchTypes.Regex Then
+            If CType(CType(DrpNameType.SelectedItem, ListViewItem).Tag, NameMatchTypes) = NameMatchTypes.regex Then
                 Try
                     Dim objRegEx As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex(Me.TxtObjectName.Text)
                     ' Any exception while parsing or trying the pattern becomes a validation
                     ' message instead of a saved rule.
-                    Dim Ignore As Boolean = objRegEx.IsMatch("testinputstring")
+                    objRegEx.IsMatch("testinputstring")
                 Catch ex As Exception
                     errMsg.Append("The regular expression could not be parsed (" & ex.Message & ")")
                 End Try
-            ElseIf CType(CType(DrpNameType.SelectedItem, ListViewItem).Tag, NameMatchTypes) <> NameMatchTypes.Matches And Trim(Me.TxtObjectName.Text) = "" Then
+            ElseIf CType(CType(DrpNameType.SelectedItem, ListViewItem).Tag, NameMatchTypes) <> NameMatchTypes.matches And Trim(Me.TxtObjectName.Text) = "" Then
                 errMsg.Append("Please enter an object name to apply the match to, or select the 'matches' or 'regex' match types")
-            ElseIf CType(CType(DrpNameType.SelectedItem, ListViewItem).Tag, NameMatchTypes) = NameMatchTypes.Matches And Trim(Me.TxtObjectName.Text) = "" Then
+            ElseIf CType(CType(DrpNameType.SelectedItem, ListViewItem).Tag, NameMatchTypes) = NameMatchTypes.matches And Trim(Me.TxtObjectName.Text) = "" Then
                 ' Choosing No leaves the dialog open without saving and without showing any other
                 ' validation messages.
                 If MsgBox("Matching the object name to an empty string will result in a positive match for all objects which are compared with this rule. Are you sure you wish to continue?", MsgBoxStyle.YesNo, "Confirm Global Match") = MsgBoxResult.No Then
@@ -215,7 +215,7 @@ Public Class EditRuleForm
     End Sub
 
     Private Sub DrpNameType_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles DrpNameType.SelectedIndexChanged
-        If CType(CType(DrpNameType.SelectedItem, ListViewItem).Tag, NameMatchTypes) = NameMatchTypes.Regex AndAlso Me.TxtObjectName.Text = "" Then
+        If CType(CType(DrpNameType.SelectedItem, ListViewItem).Tag, NameMatchTypes) = NameMatchTypes.regex AndAlso Me.TxtObjectName.Text = "" Then
             SydaRa.Forms.Highlight.ShowHighlight(Me, Me.TxtObjectName, SydaRa.Forms.Highlight.HighlightAlign.AlignRight, "Please type a regular expression into the object name textbox. All objects whose name is matched by this expression will have this rule applied to them", False)
         End If
     End Sub
@@ -247,7 +247,7 @@ Public Class EditRuleForm
 
         objRuleSetting.Width = Me.PnlRuleSettings.Width
         objRuleSetting.Height = Me.PnlRuleSettings.Height
-        Me.PnlRuleSettings.Controls.Add(CType(objRuleSetting, System.Windows.Forms.Control))
+        Me.PnlRuleSettings.Controls.Add(objRuleSetting)
 
     End Sub
 End Class

@@ -23,8 +23,8 @@ Partial Public Class ViewCommandLinesForm
     Friend WithEvents BtnNew As System.Windows.Forms.Button
     Friend WithEvents BtnClose As System.Windows.Forms.Button
     Friend WithEvents Label1 As System.Windows.Forms.Label
-    Friend WithEvents LstRules As System.Windows.Forms.ListView
-    Friend WithEvents ColRule As System.Windows.Forms.ColumnHeader
+    Friend WithEvents LstCommandLines As System.Windows.Forms.ListView
+    Friend WithEvents ColCommandLine As System.Windows.Forms.ColumnHeader
     Friend WithEvents PictureBox1 As System.Windows.Forms.PictureBox
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
         Dim resources As System.Resources.ResourceManager = New System.Resources.ResourceManager(GetType(ViewCommandLinesForm))
@@ -34,8 +34,8 @@ Partial Public Class ViewCommandLinesForm
         Me.BtnNew = New System.Windows.Forms.Button
         Me.BtnClose = New System.Windows.Forms.Button
         Me.Label1 = New System.Windows.Forms.Label
-        Me.LstRules = New System.Windows.Forms.ListView
-        Me.ColRule = New System.Windows.Forms.ColumnHeader
+        Me.LstCommandLines = New System.Windows.Forms.ListView
+        Me.ColCommandLine = New System.Windows.Forms.ColumnHeader
         Me.PictureBox1 = New System.Windows.Forms.PictureBox
         Me.SuspendLayout()
         '
@@ -96,24 +96,24 @@ Partial Public Class ViewCommandLinesForm
         Me.Label1.Text = "You may send the data from your synchronizations to any third party software whic" & _
             "h supports command line execution, such as text-comparison tools or text editors"
         '
-        'LstRules
+        'LstCommandLines
         '
-        Me.LstRules.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+        Me.LstCommandLines.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
                     Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.LstRules.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
-        Me.LstRules.Columns.AddRange(New System.Windows.Forms.ColumnHeader() {Me.ColRule})
-        Me.LstRules.HeaderStyle = System.Windows.Forms.ColumnHeaderStyle.None
-        Me.LstRules.Location = New System.Drawing.Point(176, 80)
-        Me.LstRules.Name = "LstRules"
-        Me.LstRules.Size = New System.Drawing.Size(304, 132)
-        Me.LstRules.TabIndex = 0
-        Me.LstRules.View = System.Windows.Forms.View.Details
+        Me.LstCommandLines.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
+        Me.LstCommandLines.Columns.AddRange(New System.Windows.Forms.ColumnHeader() {Me.ColCommandLine})
+        Me.LstCommandLines.HeaderStyle = System.Windows.Forms.ColumnHeaderStyle.None
+        Me.LstCommandLines.Location = New System.Drawing.Point(176, 80)
+        Me.LstCommandLines.Name = "LstCommandLines"
+        Me.LstCommandLines.Size = New System.Drawing.Size(304, 132)
+        Me.LstCommandLines.TabIndex = 0
+        Me.LstCommandLines.View = System.Windows.Forms.View.Details
         '
-        'ColRule
+        'ColCommandLine
         '
-        Me.ColRule.Text = "Rule"
-        Me.ColRule.Width = 285
+        Me.ColCommandLine.Text = "Rule"
+        Me.ColCommandLine.Width = 285
         '
         'PictureBox1
         '
@@ -133,7 +133,7 @@ Partial Public Class ViewCommandLinesForm
         Me.ClientSize = New System.Drawing.Size(566, 218)
         Me.Controls.Add(Me.BtnNew)
         Me.Controls.Add(Me.PictureBox1)
-        Me.Controls.Add(Me.LstRules)
+        Me.Controls.Add(Me.LstCommandLines)
         Me.Controls.Add(Me.Label1)
         Me.Controls.Add(Me.BtnClose)
         Me.Controls.Add(Me.BtnDelete)

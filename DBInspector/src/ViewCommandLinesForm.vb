@@ -17,11 +17,11 @@ Public Class ViewCommandLinesForm
 
 #Region " Form handlers "
 
-    Private Sub ViewRulesForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub ViewCommandLinesForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         BindCommandLines()
         ' Runs the selection handler once with nothing selected, so Edit and Delete start
         ' disabled.
-        LstRules_SelectedIndexChanged(Nothing, Nothing)
+        LstCommandLines_SelectedIndexChanged(Nothing, Nothing)
     End Sub
 
 #End Region
@@ -41,7 +41,7 @@ Public Class ViewCommandLinesForm
         For Each cmd As CommandLine In CommandLines
             Dim itmCmd As New ListViewItem(cmd.FriendlyName)
             itmCmd.Tag = cmd
-            LstRules.Items.Add(itmCmd)
+            LstCommandLines.Items.Add(itmCmd)
         Next
     End Sub
 
@@ -58,10 +58,10 @@ Public Class ViewCommandLinesForm
 
 #Region " Third Party "
 
-    Private Sub LstRules_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LstRules.SelectedIndexChanged
+    Private Sub LstCommandLines_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LstCommandLines.SelectedIndexChanged
         ' Edit and delete act on a single item, so no selection or several selected disables both.
-        BtnEdit.Enabled = (LstRules.SelectedItems.Count = 1)
-        BtnDelete.Enabled = (LstRules.SelectedItems.Count = 1)
+        BtnEdit.Enabled = (LstCommandLines.SelectedItems.Count = 1)
+        BtnDelete.Enabled = (LstCommandLines.SelectedItems.Count = 1)
     End Sub
 
     Private Sub EditCommand(ByVal Cmd As CommandLine, ByVal OverwriteExisting As Boolean)
@@ -75,12 +75,12 @@ Public Class ViewCommandLinesForm
             If OverwriteExisting Then
                 ' Updates the selected item in place, so the selection must still be the item that
                 ' was passed in.
-                LstRules.SelectedItems(0).Text = frmEdit.CommandToEdit.FriendlyName
-                LstRules.SelectedItems(0).Tag = frmEdit.CommandToEdit
+                LstCommandLines.SelectedItems(0).Text = frmEdit.CommandToEdit.FriendlyName
+                LstCommandLines.SelectedItems(0).Tag = frmEdit.CommandToEdit
             Else
                 Dim itm As New ListViewItem(frmEdit.CommandToEdit.FriendlyName)
                 itm.Tag = frmEdit.CommandToEdit
-                LstRules.Items.Add(itm)
+                LstCommandLines.Items.Add(itm)
             End If
             ' Copies the list back into CommandLines so the shared collection matches the dialog.
             SaveCommands()
@@ -93,22 +93,22 @@ Public Class ViewCommandLinesForm
 
     Private Sub BtnNew_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnNew.Click
         ' The cap counts list entries, so editing stays allowed once the limit is reached.
-        If LstRules.Items.Count >= MaximumCommandLines Then
+        If LstCommandLines.Items.Count >= MaximumCommandLines Then
             MsgBox("Please upgrade to the Professional version to integrate with an unlimited number of third party applications", MsgBoxStyle.OkOnly, "Third Party Integration")
         Else
             EditCommand(Nothing, False)
         End If
     End Sub
 
-    Private Sub BtnEdit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnEdit.Click, LstRules.DoubleClick
-        If LstRules.SelectedItems.Count <> 1 Then Exit Sub
-        EditCommand(DirectCast(LstRules.SelectedItems(0).Tag, CommandLine), True)
+    Private Sub BtnEdit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnEdit.Click, LstCommandLines.DoubleClick
+        If LstCommandLines.SelectedItems.Count <> 1 Then Exit Sub
+        EditCommand(DirectCast(LstCommandLines.SelectedItems(0).Tag, CommandLine), True)
     End Sub
 
     Private Sub BtnDelete_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnDelete.Click
-        If LstRules.SelectedItems.Count = 0 Then Exit Sub
+        If LstCommandLines.SelectedItems.Count = 0 Then Exit Sub
         If MsgBox("Are you certain you wish to delete this item?", MsgBoxStyle.YesNo, "Third Party Integration") = MsgBoxResult.No Then Exit Sub
-        For Each itm As ListViewItem In LstRules.SelectedItems
+        For Each itm As ListViewItem In LstCommandLines.SelectedItems
             Try
                 ' Removes the entry's file, named after its friendly name plus ".bbs". Failures
                 ' are ignored so the item still leaves the list.
@@ -116,7 +116,7 @@ Public Class ViewCommandLinesForm
                 If fl.Exists Then fl.Delete()
             Catch ex As Exception
             End Try
-            LstRules.Items.Remove(itm)
+            LstCommandLines.Items.Remove(itm)
         Next
         HasChanged = True
         SaveCommands()
@@ -127,7 +127,7 @@ Public Class ViewCommandLinesForm
     ''' </summary>
     Private Sub SaveCommands()
         CommandLines.Clear()
-        For Each itm As ListViewItem In LstRules.Items
+        For Each itm As ListViewItem In LstCommandLines.Items
             CommandLines.Add(itm.Tag)
         Next
     End Sub

@@ -90,7 +90,6 @@ Public Class ViewRulesControl
 
 
         For Each LI As ListViewItem In LstRules.SelectedItems
-            Dim R As BaseRule = LI.Tag
             LstRules.Items.Remove(LI)
         Next
 

@@ -358,7 +358,7 @@ Public Class ProgramTests
                                                       Asked = ClickButton(Dlg, "New")
                                                       Return False
                                                   End If
-                                                  Return DirectCast(Dlg, ViewCommandLinesForm).LstRules.Items.Count > 0 AndAlso ClickButton(Dlg, "Close")
+                                                  Return DirectCast(Dlg, ViewCommandLinesForm).LstCommandLines.Items.Count > 0 AndAlso ClickButton(Dlg, "Close")
                                               End Function)
         Assert.Equal(New String() {"Third Party Integration", "New Command Line"}, Seen.ToArray)
         Assert.Contains("<CommandLineArgs>[dbinspectorsource] ", File.ReadAllText(Path.Combine(Home.FullName, "commands", "Copy.bbs")))
@@ -398,7 +398,7 @@ Public Class ProgramTests
                                                   Stage += 1
                                                   If Stage = 1 Then Return Not ClickButton(Editor, "New")
                                                   If Stage = 2 Then
-                                                      Editor.LstRules.Items(0).Selected = True
+                                                      Editor.LstCommandLines.Items(0).Selected = True
                                                       Return Not ClickButton(Editor, "Delete")
                                                   End If
                                                   Return ClickButton(Editor, "Close")
