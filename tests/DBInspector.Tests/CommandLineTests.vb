@@ -1,4 +1,4 @@
-''' <summary>J17 and J18: the program started with arguments, as a user starts it.</summary>
+''' <summary>The program started with arguments, as a user starts it.</summary>
 Public Class CommandLineTests
 
     Private Shared ReadOnly Exe As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "DBInspector.exe")
@@ -18,7 +18,7 @@ Public Class CommandLineTests
     End Function
 
     <Fact>
-    Public Sub J17_HelpWritesTheFlagsToTheLog()
+    Public Sub HelpWritesTheFlagsToTheLog()
         Dim Text As String = TempFile("dbinspector-help.txt")
         Run("-help -logto " & Text)
         Dim Log As String = File.ReadAllText(Text)
@@ -37,7 +37,7 @@ Public Class CommandLineTests
     End Sub
 
     <Fact>
-    Public Sub J18_CompareFromTheCommandLineIsRefusedUnregistered()
+    Public Sub CompareFromTheCommandLineIsRefusedUnregistered()
         Dim Text As String = TempFile("dbinspector-compare.txt")
         Dim Script As String = TempFile("dbinspector-compare.sql")
         Run("-type mysql -saveto " & Script & " -logto " & Text)

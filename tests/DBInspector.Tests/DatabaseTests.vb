@@ -1,5 +1,5 @@
 ''' <summary>
-''' J20: the database helpers build SQL, run it and read tables. MySql and ODBCDatabase run on
+''' The database helpers build SQL, run it and read tables. MySql and ODBCDatabase run on
 ''' MariaDB (dbinspector_source only); the quoting helpers of every class run without a server.
 ''' </summary>
 Public Class DatabaseTests

@@ -1,7 +1,7 @@
 Imports SydaRa.DB.DBInspector.Rules
 
 ''' <summary>
-''' J19: the engine compares two inspectors, applies the profile's rules and scripts the difference.
+''' The engine compares two inspectors, applies the profile's rules and scripts the difference.
 ''' Sql Server can't run here, so its inspectors are filled in memory; MySql runs on MariaDB.
 ''' </summary>
 Public Class EngineTests

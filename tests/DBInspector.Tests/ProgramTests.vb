@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 Imports DBInspector
 Imports SydaRa.DB.DBInspector.DBEntities
 
-''' <summary>The main window's jobs (J1-J16), driven as a user drives them.</summary>
+''' <summary>The main window's jobs, driven as a user drives them.</summary>
 Public Class ProgramTests
     Implements IDisposable
 
@@ -51,7 +51,7 @@ Public Class ProgramTests
     End Function
 
     <Fact>
-    Public Sub J01_StartOpensTheMainWindow()
+    Public Sub StartOpensTheMainWindow()
         Dim Settings As New SydaRa.Forms.Settings
         Settings.SetSetting(DBInspector.Settings.Keys.WhenLastUpdateChecked, Date.Now.AddMonths(-2).ToString("d MMM yyyy"))
         F = StartApp()
@@ -67,7 +67,7 @@ Public Class ProgramTests
     End Sub
 
     <Fact>
-    Public Sub J02_ProfilesAreSavedListedReopenedRenamedAndDeleted()
+    Public Sub ProfilesAreSavedListedReopenedRenamedAndDeleted()
         F = StartApp()
         Assert.Equal("Ignore objects beginning with dt_", DirectCast(F.ViewRulesControl1.LstRules.Items(0).Tag, SydaRa.DB.DBInspector.Rules.BaseRule).Name)
         NewMariaDBProfile("Alpha")
@@ -102,7 +102,7 @@ Public Class ProgramTests
     End Sub
 
     <Fact>
-    Public Sub J02_SaveRefusesAnEmptyNameACaseTwinAndNoTypeAndNewStopsAtSeven()
+    Public Sub SaveRefusesAnEmptyNameACaseTwinAndNoTypeAndNewStopsAtSeven()
         F = StartApp()
         NewMariaDBProfile("Alpha")
         F.BtnNew.PerformClick()
@@ -123,7 +123,7 @@ Public Class ProgramTests
     End Sub
 
     <Fact>
-    Public Sub J03_DatabaseTypeShowsTheMatchingPanelsAndBrowseFillsTheBox()
+    Public Sub DatabaseTypeShowsTheMatchingPanelsAndBrowseFillsTheBox()
         F = StartApp()
         For Each Index As Integer In New Integer() {1, 2, 3}
             F.DrpProfileType.SelectedIndex = Index
@@ -147,7 +147,7 @@ Public Class ProgramTests
     End Sub
 
     <Fact>
-    Public Sub J04_CompareFillsTheListsAndEscapeStopsARun()
+    Public Sub CompareFillsTheListsAndEscapeStopsARun()
         Compare()
         Assert.Equal(New String() {"Create table invoices"}, Texts(F.LstResults))
         Assert.Equal(New String() {"Create table customers", "Create table invoices"}, Texts(F.LstSource).OrderBy(Function(S) S).ToArray())
@@ -166,7 +166,7 @@ Public Class ProgramTests
     End Sub
 
     <Fact>
-    Public Sub J05_MagnifierListsOneDatabase()
+    Public Sub MagnifierListsOneDatabase()
         MariaDB.Reset(SourceDatabase, "create table customers (id int)")
         F = StartApp()
         NewMariaDBProfile("MariaDB")
@@ -177,7 +177,7 @@ Public Class ProgramTests
     End Sub
 
     <Fact>
-    Public Sub J06_FilterShowsOneKindOfItem()
+    Public Sub FilterShowsOneKindOfItem()
         Compare()
         F.MIShowViews.PerformClick()
         Assert.Empty(Texts(F.LstResults))
@@ -193,7 +193,7 @@ Public Class ProgramTests
     End Sub
 
     <Fact>
-    Public Sub J07_SearchFiltersByRegularExpressionIgnoringCase()
+    Public Sub SearchFiltersByRegularExpressionIgnoringCase()
         Compare()
         F.TabResults.SelectedTab = F.TPSource
         F.TxtSearchSource.Text = "INVOICE"
@@ -209,7 +209,7 @@ Public Class ProgramTests
     End Sub
 
     <Fact>
-    Public Sub J08_PreviewShowsTheSelectedItemOrTheInstructions()
+    Public Sub PreviewShowsTheSelectedItemOrTheInstructions()
         Compare()
         Item(F.LstResults, "Create table invoices").Selected = True
         Assert.StartsWith("Create table invoices", F.TxtPreview.Text)
@@ -221,7 +221,7 @@ Public Class ProgramTests
     End Sub
 
     <Fact>
-    Public Sub J09_J10_RunAfterTheCountdownColoursTheItemAndEditReplacesTheSql()
+    Public Sub RunAfterTheCountdownColoursTheItemAndEditReplacesTheSql()
         Compare()
         Dim Invoices As ListViewItem = Item(F.LstResults, "Create table invoices")
         Invoices.Selected = True
@@ -251,7 +251,7 @@ Public Class ProgramTests
     End Sub
 
     <Fact>
-    Public Sub J11_ScriptIsForRegisteredUsers()
+    Public Sub ScriptIsForRegisteredUsers()
         Compare()
         Item(F.LstResults, "Create table invoices").Selected = True
         Assert.Equal(New String() {"Please Upgrade"}, Dialogs(Sub() F.MIScriptSql.PerformClick()).ToArray())
@@ -272,7 +272,7 @@ Public Class ProgramTests
     End Function
 
     <Fact>
-    Public Sub J12_RulesAreMadeEditedAndDeletedAndAppliedAgain()
+    Public Sub RulesAreMadeEditedAndDeletedAndAppliedAgain()
         Compare()
         F.MIRulesWizard.PerformClick()
         Assert.Same(F.TPRules, F.TabOptions.SelectedTab)
@@ -310,7 +310,7 @@ Public Class ProgramTests
     End Sub
 
     <Fact>
-    Public Sub J13_MappingTablesListTheSourceAndAreSavedWithTheProfile()
+    Public Sub MappingTablesListTheSourceAndAreSavedWithTheProfile()
         MariaDB.Reset(SourceDatabase, "create table customers (id int)", "create table invoices (id int)")
         F = StartApp()
         NewMariaDBProfile("MariaDB")
@@ -332,7 +332,7 @@ Public Class ProgramTests
     End Sub
 
     <Fact>
-    Public Sub J16_CommandLineTabShowsTheProfilesCommandLine()
+    Public Sub CommandLineTabShowsTheProfilesCommandLine()
         F = StartApp()
         NewMariaDBProfile("Nightly")
         Invoke(F.BtnCreateCommandLine, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(F.BtnCreateCommandLine.Links(0)))
@@ -340,7 +340,7 @@ Public Class ProgramTests
     End Sub
 
     <Fact>
-    Public Sub J14_ThirdPartyCommandLinesAreEditedSavedAndRunOnTheSelectedItem()
+    Public Sub ThirdPartyCommandLinesAreEditedSavedAndRunOnTheSelectedItem()
         Compare()
         Dim Copy As String = Path.Combine(Path.GetTempPath(), "dbinspector-copied.sql")
         File.Delete(Copy)
@@ -383,7 +383,7 @@ Public Class ProgramTests
     End Sub
 
     <Fact>
-    Public Sub J14_TheEditorDeletesAndStopsAtFiveCommandLines()
+    Public Sub TheEditorDeletesAndStopsAtFiveCommandLines()
         F = StartApp()
         For I As Integer = 1 To 5
             DBInspector.Global.CommandLines.Add(New CommandLine With {.FriendlyName = "Tool" & I, .FilePath = "/bin/true"})
@@ -413,7 +413,7 @@ Public Class ProgramTests
     End Sub
 
     <Fact>
-    Public Sub J15_AboutRegisterUpdatesSearchAndSelectAll()
+    Public Sub AboutRegisterUpdatesSearchAndSelectAll()
         Compare()
         Assert.Equal(New String() {"About Very Simple Database Inspector"}, Dialogs(Sub() F.MMAbout.PerformClick()).ToArray)
         Assert.Equal(New String() {"Search"}, Dialogs(Sub() F.MISearchDatabase.PerformClick()).ToArray)
