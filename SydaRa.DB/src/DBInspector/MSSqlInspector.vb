@@ -17,7 +17,7 @@ Namespace DBInspector
         ''' <summary>
         ''' The pattern of characters under which ALTER is matched
         ''' </summary>
-        Private ReplaceCreateOrAlertPrefixPattern As String = "^(create|alter)"
+        Private ReplaceCreateOrAlterPrefixPattern As String = "^(create|alter)"
 
         ''' <summary>
         ''' Member names are turned into SQL keywords with ToString inside regex patterns and
@@ -86,14 +86,14 @@ Namespace DBInspector
                         EntityFound = True
                         ' Lowercasing and trimming stop case and surrounding whitespace alone from
                         ' causing an update.
-                        Dim So As String = SourceEntity.Content.ToLower.Trim
-                        Dim Do_ As String = DestinationEntity.Content.ToLower.Trim
-                        If So = Do_ Then
+                        Dim SourceContent As String = SourceEntity.Content.ToLower.Trim
+                        Dim DestinationContent As String = DestinationEntity.Content.ToLower.Trim
+                        If SourceContent = DestinationContent Then
                             Exit For
                         End If
                         ' simple comparison failed - compare without leading alters, to avoid differences caused by leading 'create' / 'alter'
-                        If Trim(System.Text.RegularExpressions.Regex.Replace(So, ReplaceCreateOrAlertPrefixPattern, "")) <> _
-                        Trim(System.Text.RegularExpressions.Regex.Replace(Do_, ReplaceCreateOrAlertPrefixPattern, "")) Then
+                        If Trim(System.Text.RegularExpressions.Regex.Replace(SourceContent, ReplaceCreateOrAlterPrefixPattern, "")) <> _
+                        Trim(System.Text.RegularExpressions.Regex.Replace(DestinationContent, ReplaceCreateOrAlterPrefixPattern, "")) Then
                             ' For example, "create procedure p as select 1" and "alter procedure p
                             ' as select 1" both reduce to "procedure p as select 1". They are
                             ' therefore treated as equal.
@@ -358,14 +358,14 @@ Namespace DBInspector
                     If SourceView.Name = DestinationView.Name Then
                         DBObjectDescription = DestinationView.Content
                         ViewFound = True
-                        Dim So As String = SourceView.Content.ToLower
-                        Dim Do_ As String = DestinationView.Content.ToLower
-                        If So = Do_ Then
+                        Dim SourceContent As String = SourceView.Content.ToLower
+                        Dim DestinationContent As String = DestinationView.Content.ToLower
+                        If SourceContent = DestinationContent Then
                             Exit For
                         End If
                         ' simple comparison failed - compare without leading alters, to avoid differences caused by leading 'create' / 'alter'
-                        If Trim(System.Text.RegularExpressions.Regex.Replace(So, ReplaceCreateOrAlertPrefixPattern, "", RegexOptions.IgnoreCase)) <> _
-                        Trim(System.Text.RegularExpressions.Regex.Replace(Do_, ReplaceCreateOrAlertPrefixPattern, "")) Then
+                        If Trim(System.Text.RegularExpressions.Regex.Replace(SourceContent, ReplaceCreateOrAlterPrefixPattern, "", RegexOptions.IgnoreCase)) <> _
+                        Trim(System.Text.RegularExpressions.Regex.Replace(DestinationContent, ReplaceCreateOrAlterPrefixPattern, "")) Then
                             ViewNeedsToBeUpdated = True
                         Else
                             ViewNeedsToBeUpdated = False
