@@ -498,7 +498,7 @@ Partial Public Class ConsoleForm
 
 #End Region
 
-#Region " Miscelleneous "
+#Region " Miscellaneous "
 
     Private Sub TabResults_TabIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TabResults.SelectionChanged
         Try
